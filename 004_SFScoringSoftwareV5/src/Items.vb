@@ -1,0 +1,23 @@
+Public Class Items
+    Inherits CollectionBase
+
+    ''' <summary>
+    ''' Indexes follow insertion order.
+    ''' </summary>
+    Public Sub Add(ByVal pItem As Item)
+        Me.List.Add(pItem)
+    End Sub
+
+    ''' <summary>
+    ''' An index outside the list is ignored without error.
+    ''' </summary>
+    Public Sub Remove(ByVal iIndex As Integer)
+        If (iIndex <= Count - 1) And (iIndex >= 0) Then Me.List.RemoveAt(iIndex)
+    End Sub
+
+    Public ReadOnly Property Item(ByVal iIndex As Integer) As Item
+        Get
+            Item = CType(List(iIndex), Item)
+        End Get
+    End Property
+End Class
