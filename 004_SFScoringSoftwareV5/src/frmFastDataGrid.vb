@@ -412,7 +412,7 @@ Public Class frmFastDataGrid
                                     Next
 
                                 ElseIf IsNumeric(cell.Value) = True Then
-                                    If oItem.BoolQueryTypeByValue(cell.Value) = False Then 'None of the valid response values was chosen
+                                    If oItem.ResponseIsInRange(cell.Value) = False Then 'None of the valid response values was chosen
                                         bInvalidData = True
                                         sInvalidList = sInvalidList & sItemName & ", "
                                         For Each oResponse As Response In oItem.Responses

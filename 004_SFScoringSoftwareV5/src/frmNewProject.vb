@@ -127,7 +127,7 @@ Public Class frmNewProject
 
             ' PIQ-R projects never collect respondent information, so the option is forced to No
             ' and locked.
-            If oCurrentProject.SurveyID = Surveys.SurveyID.PIQR Then
+            If oCurrentProject.SurveyID = Surveys.SurveyID.PIQ6 Then
                 radCollectMemberInfo_no.Checked = True
                 radCollectMemberInfo_no.Enabled = False
                 radCollectMemberInfo_yes.Enabled = False
@@ -339,7 +339,7 @@ Public Class frmNewProject
             radMedicalExpenditure_no.Checked = True
 
             'Remove collect member info for PIQ-R
-            If oCurrentSurvey.SurveyID = Surveys.SurveyID.PIQR Then
+            If oCurrentSurvey.SurveyID = Surveys.SurveyID.PIQ6 Then
                 radCollectMemberInfo_no.Checked = True
                 radCollectMemberInfo_no.Enabled = False
                 radCollectMemberInfo_yes.Enabled = False

@@ -251,11 +251,6 @@ Module modMain
     Public oSF12Scoring As SF12Class
     Public oSF12v2Scoring As SF12v2Class
     Public oSF8Scoring As SF8Class
-    Public oSF36Reporting As SF36_ReportClass
-    Public oSF36v2Reporting As SF36v2_ReportClass
-    Public oSF12Reporting As SF12_ReportClass
-    Public oSF12v2Reporting As SF12v2_ReportClass
-    Public oSF8Reporting As SF8_ReportClass
 
     Public oItemDictionary As DictionaryClass
 
@@ -315,7 +310,7 @@ Module modMain
     ''' Fixed en-US number format with user overrides turned off, so it does not depend on the
     ''' machine's regional settings.
     ''' </summary>
-    Public enUS_NumberFormatInfo As Globalization.NumberFormatInfo = New System.Globalization.CultureInfo("en-US", False).NumberFormat
+    Public enUS_NumberFormatInfo As System.Globalization.NumberFormatInfo = New System.Globalization.CultureInfo("en-US", False).NumberFormat
 #End Region
 
 #Region " Functions "

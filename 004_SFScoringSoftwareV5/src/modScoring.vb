@@ -127,7 +127,7 @@ Module modScoring
             oMedicalExpenditurePredictor.CalculateMonthlyMedicalExpenditure()
 
             'Get Medical Expenditure
-            If oMedicalExpenditurePredictor.ExpenditureCaculated Then
+            If oMedicalExpenditurePredictor.ExpenditureCalculated Then
                 dMedicalExpenditure = oMedicalExpenditurePredictor.MedicalExpenditure
             End If
         End If

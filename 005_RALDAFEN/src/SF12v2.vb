@@ -640,7 +640,7 @@ Public Class SF12v2
    End Function
 
    Public Function transform2(ByRef mResponses As Dictionary(Of String, Double), _
-                             ByVal scalename) As Object
+                             ByVal scalename As Object) As Object
 
       Dim answeredItems As Double
       Dim origItems, util1 As Integer
