@@ -82,6 +82,36 @@ Public Class SFNorms
         End If
     End Sub
 
+    ''' <summary>
+    ''' Compares a score with the SF norm of the respondent's age band, else gender, else the
+    ''' overall sample, as Benchmarks.GetConditionBenchmarkInterpretation compares with a condition
+    ''' benchmark. The norm set is the current project's and survey's (DetermineNormSetID). Returns
+    ''' an empty string when no norm is found.
+    ''' </summary>
+    Public Function GetAgeGenderInterpretation(ByVal normSet As String, ByVal recallPeriodID As Integer, ByVal score As Double, ByVal scale As String, ByVal gender As Benchmarks.Gender?, ByVal age As Integer) As String
+        Dim interpretation As String = String.Empty
+        Dim genderGroup As String = "Overall"
+
+        If gender.HasValue Then
+            genderGroup = If(gender.Value = Benchmarks.Gender.Men, "Male", "Female")
+        End If
+
+        Dim norm As Double = GetSFNorm(scale, genderGroup, age)
+
+        If norm <> 0.0 Then
+            Select Case score - norm
+                Case Is < -10
+                    interpretation = "Far below"
+                Case -10 To -5
+                    interpretation = "Below"
+                Case Is > -5
+                    interpretation = "At or above"
+            End Select
+        End If
+
+        Return interpretation
+    End Function
+
 #End Region
 
 #Region "Private Fucntions"
