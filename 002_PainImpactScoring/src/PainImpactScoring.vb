@@ -309,8 +309,8 @@ Public Class PainImpactScoring
         CalculateSummationScore = ITEM_INVALID
         ' Any single unanswered item leaves the whole sum at ITEM_INVALID; no partial sum is
         ' formed.
-        If piFPain1_Response <> ITEM_INVALID And piFPain2_Response <> ITEM_INVALID And piFPain3_Response <> ITEM_INVALID _
-            And piFPain4_Response <> ITEM_INVALID And piFPain5_Response <> ITEM_INVALID And piFPain6_Response <> ITEM_INVALID Then
+        If piFPain1_Recoded <> ITEM_INVALID And piFPain2_Recoded <> ITEM_INVALID And piFPain3_Recoded <> ITEM_INVALID _
+            And piFPain4_Recoded <> ITEM_INVALID And piFPain5_Recoded <> ITEM_INVALID And piFPain6_Recoded <> ITEM_INVALID Then
             CalculateSummationScore = piFPain1_Recoded + piFPain2_Recoded + piFPain3_Recoded + piFPain4_Recoded + piFPain5_Recoded + piFPain6_Recoded
         End If
 
@@ -335,7 +335,7 @@ Public Class PainImpactScoring
         Dim iNumItems As Integer = 0
         Dim iUpper As Integer = 0
 
-        If piFPain1_Response <> ITEM_INVALID Then
+        If piFPain1_Recoded <> ITEM_INVALID Then
             iNumItems = iNumItems + 1
             ReDim Preserve iScoredResp(iNumItems - 1)
             ReDim Preserve iNumRespCats(iNumItems - 1)
@@ -361,7 +361,7 @@ Public Class PainImpactScoring
 
         ' The blocks must stay in question order so Beta remains in step with Alpha and
         ' iNumRespCats. Example: with items 1 and 2 answered, Beta runs from index 0 to 8.
-        If piFPain2_Response <> ITEM_INVALID Then
+        If piFPain2_Recoded <> ITEM_INVALID Then
             iNumItems = iNumItems + 1
             ReDim Preserve iScoredResp(iNumItems - 1)
             ReDim Preserve iNumRespCats(iNumItems - 1)
@@ -377,7 +377,7 @@ Public Class PainImpactScoring
             Beta(iUpper + 4) = 2.4297
         End If
 
-        If piFPain3_Response <> ITEM_INVALID Then
+        If piFPain3_Recoded <> ITEM_INVALID Then
             iNumItems = iNumItems + 1
             ReDim Preserve iScoredResp(iNumItems - 1)
             ReDim Preserve iNumRespCats(iNumItems - 1)
@@ -393,7 +393,7 @@ Public Class PainImpactScoring
             Beta(iUpper + 4) = 2.29237
         End If
 
-        If piFPain4_Response <> ITEM_INVALID Then
+        If piFPain4_Recoded <> ITEM_INVALID Then
             iNumItems = iNumItems + 1
             ReDim Preserve iScoredResp(iNumItems - 1)
             ReDim Preserve iNumRespCats(iNumItems - 1)
@@ -409,7 +409,7 @@ Public Class PainImpactScoring
             Beta(iUpper + 4) = 2.31196
         End If
 
-        If piFPain5_Response <> ITEM_INVALID Then
+        If piFPain5_Recoded <> ITEM_INVALID Then
             iNumItems = iNumItems + 1
             ReDim Preserve iScoredResp(iNumItems - 1)
             ReDim Preserve iNumRespCats(iNumItems - 1)
@@ -425,7 +425,7 @@ Public Class PainImpactScoring
             Beta(iUpper + 4) = 2.20186
         End If
 
-        If piFPain6_Response <> ITEM_INVALID Then
+        If piFPain6_Recoded <> ITEM_INVALID Then
             iNumItems = iNumItems + 1
             ReDim Preserve iScoredResp(iNumItems - 1)
             ReDim Preserve iNumRespCats(iNumItems - 1)

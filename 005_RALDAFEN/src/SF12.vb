@@ -225,7 +225,7 @@ Public Class SF12
                 MISSING = secondItem
             End If
 
-            mResponses.Add(secondItem, respVal)
+            mResponses.Add(secondItem, -1)
             isAllValid = False
         Next
 
