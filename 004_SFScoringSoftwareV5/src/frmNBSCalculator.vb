@@ -136,6 +136,7 @@ Partial Public Class frmNBSCalculator
         'RESET CONTROLS AND VALUES...
         bDataScored = False
         bDataSaved = False
+        cmdSave.Enabled = False
 
         'Determine Starting Data Path from Registry
         sDataPath = ReadRegistryKey("Software\\DraleTra Incorporated\\Health Outcomes Scoring Software 5.0\\Default Settings", RegistryHive.LocalMachine, "Data Directory")
@@ -174,10 +175,10 @@ Partial Public Class frmNBSCalculator
             sDataFileNamePath = OpenFileDialog1.FileName.Trim
 
             'Get the sDataFile name from the sDataPath
-            sDataFileName = sDataFileNamePath.Substring(sDataFileNamePath.LastIndexOf("\") + 1).Trim
+            sDataFileName = sDataFileNamePath.Substring(sDataFileNamePath.LastIndexOf(Path.DirectorySeparatorChar) + 1).Trim
 
             'Set data path
-            sDataPath = sDataFileNamePath.Substring(0, sDataFileNamePath.LastIndexOf("\")).Trim
+            sDataPath = sDataFileNamePath.Substring(0, sDataFileNamePath.LastIndexOf(Path.DirectorySeparatorChar)).Trim
 
             ' A name without a dot has no extension. Only .xls is refused here; every other
             ' extension goes on to delimiter detection.
@@ -380,7 +381,7 @@ Partial Public Class frmNBSCalculator
                                     oScale.FoundInDataSet = True
                                 End If
 
-                                If oScale.ScaleName.Trim.ToUpper = "HT" And stItem.ToUpper = oScale.ScaleName Then
+                                If oScale.ScaleName.Trim.ToUpper = "HT" And stArrayMember.Trim.ToUpper = oScale.ScaleName Then
                                     bIsHT_Scored = True
                                 End If
 
@@ -889,6 +890,7 @@ Partial Public Class frmNBSCalculator
 
         ' Scoring stays off until a file is browsed against the newly selected survey's scales.
         cmdScore.Enabled = False
+        cmdSave.Enabled = False
 
         'Read Registry and invoke default landscape class here...But only initialize
         'the controls for the Default Scoring Method if the current Survey Version has
@@ -974,6 +976,102 @@ Partial Public Class frmNBSCalculator
 
         End Try
 
+
+    End Sub
+
+    ''' <summary>
+    ''' Scores oInputDataTable into oDataTable: the imported columns followed by one column per
+    ''' scale, <SCALE>_NBS for the SF-36 (SF36.v1_to_nbs) or <SCALE>_V1 for the SF-36v2 (method 1
+    ''' SF36v2.v2_to_v1, method 2 SF36v2.nbs_to_v1), under the survey's default norms. Each input
+    ''' is read from the column Browse found for the scale and is passed under that column's name.
+    ''' A blank, non-numeric or out-of-range input leaves its output empty. PCS, MCS, RCI and SF-6D
+    ''' need item answers, so these conversions give none.
+    ''' </summary>
+    Private Sub ScoreData()
+        Dim oScale As Scale
+        Dim oInputRow As DataRow
+        Dim iMethodID As Integer = 0
+        Dim stMethodName As String = String.Empty
+        Dim dValue As Double
+        Dim dicResponses As Dictionary(Of String, Double)
+        Dim dicResults As Dictionary(Of String, Double)
+        Dim oSF36 As New SF36Class
+        Dim oSF36v2 As New SF36V2Class
+        Dim bIsVersion1 As Boolean = (oSF36Survey.SurveyID = Surveys.SurveyID.SF36v1)
+        Dim stSuffix As String = IIf(bIsVersion1, "_NBS", "_V1")
+
+        For Each oRadBtn As RadioButton In Me.panScoringMethods.Controls
+            If oRadBtn.Checked Then
+                iMethodID = CInt(oRadBtn.Name)
+                stMethodName = oRadBtn.Text.Trim
+            End If
+        Next
+
+        For Each oNorm As Norm In oSF36Survey.Norms
+            If oNorm.IsDefault Then
+                oSF36.norms = oNorm.NormID
+                oSF36v2.norms = oNorm.NormID
+            End If
+        Next
+        oSF36.recall_period = oSF36Survey.RecallID
+        oSF36v2.recall_period = oSF36Survey.RecallID
+
+        Me.Cursor = Cursors.WaitCursor
+        oDataTable = oInputDataTable.Copy()
+        For Each oScale In oSF36Survey.Scales
+            If Not oScale.ScaleName.ToUpper = "HT" And Not oDataTable.Columns.Contains(oScale.ScaleName & stSuffix) Then
+                oDataTable.Columns.Add(oScale.ScaleName & stSuffix, GetType(Double))
+            End If
+        Next
+
+        For iRow As Integer = 0 To oInputDataTable.Rows.Count - 1
+            oInputRow = oInputDataTable.Rows(iRow)
+            dicResponses = New Dictionary(Of String, Double)
+            For Each oScale In oSF36Survey.Scales
+                If oScale.FoundInDataSet AndAlso Double.TryParse(oInputRow.Item(oScale.DataOrder - 1).ToString, dValue) Then
+                    dicResponses(oInputDataTable.Columns(oScale.DataOrder - 1).ColumnName.Trim.ToUpper) = dValue
+                End If
+            Next
+
+            If bIsVersion1 Then
+                oSF36.clear()
+                oSF36.responses = dicResponses
+                oSF36.v1_to_nbs()
+                dicResults = oSF36.results
+            Else
+                oSF36v2.Clear()
+                oSF36v2.responses = dicResponses
+                If iMethodID = 2 Then
+                    oSF36v2.nbs_to_v1()
+                Else
+                    oSF36v2.v2_to_v1()
+                End If
+                dicResults = oSF36v2.results
+            End If
+
+            ' -1 is the library's not-scored value; it is shown and exported as an empty cell.
+            For Each oScale In oSF36Survey.Scales
+                If Not oScale.ScaleName.ToUpper = "HT" Then
+                    dValue = dicResults(oScale.ScaleName.ToUpper & IIf(bIsVersion1, "_NBS", ""))
+                    oDataTable.Rows(iRow).Item(oScale.ScaleName & stSuffix) = IIf(dValue = -1, DBNull.Value, dValue)
+                End If
+            Next
+        Next
+
+        dgDataGrid.SetDataBinding(oDataTable, String.Empty)
+        dgDataGrid.Refresh()
+
+        bDataScored = True
+        bDataSaved = False
+        cmdSave.Enabled = True
+        Me.Cursor = Cursors.Default
+
+        'Record the scoring method as the default for this survey
+        Try
+            SetRegistryKey("Software\\DraleTra Incorporated\\Health Outcomes Scoring Software 5.0\\Default Settings", "Default Scale Scoring Method", stMethodName, RegistryHive.LocalMachine, True)
+        Catch exc As Exception
+
+        End Try
 
     End Sub
 

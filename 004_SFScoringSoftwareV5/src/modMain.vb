@@ -1845,8 +1845,8 @@ Module modMain
         If Not iIndex = -1 Then
             Dim sChar As String
             ' A non-space character must appear more than two positions past the first space;
-            ' otherwise Substring runs past the end and throws.
-            While (Not bGotSplit)
+            ' otherwise the search stops at the end of the line and Nothing is returned.
+            While (Not bGotSplit) AndAlso iOffset < iLen - 1
                 iOffset = iOffset + 1
                 sChar = psInString.Substring(iOffset, 1)
 
