@@ -1693,25 +1693,26 @@ Module modMain
         ' positions in this list: 0 transparent, 1 yellow, 2 green, 3 red, 4 grey.
         Dim objImage As Drawing.Image
 
-        '' Add the images to the TreeView
-        objImage = Drawing.Image.FromFile(My.Application.Info.DirectoryPath & _
-            My.Settings.ImagePath & "\transparent.gif")
+        '' Add the images to the TreeView. They are read as file bytes, which takes the backslash
+        '' paths under Mono as other file access does.
+        objImage = Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(My.Application.Info.DirectoryPath & _
+            My.Settings.ImagePath & "\transparent.gif")))
         tvImageList.Images.Add(objImage)
 
-        objImage = Drawing.Image.FromFile(My.Application.Info.DirectoryPath & _
-            My.Settings.ImagePath & "\YellowLightSmall.gif")
+        objImage = Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(My.Application.Info.DirectoryPath & _
+            My.Settings.ImagePath & "\YellowLightSmall.gif")))
         tvImageList.Images.Add(objImage)
 
-        objImage = Drawing.Image.FromFile(My.Application.Info.DirectoryPath & _
-            My.Settings.ImagePath & "\GreenLightSmall.gif")
+        objImage = Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(My.Application.Info.DirectoryPath & _
+            My.Settings.ImagePath & "\GreenLightSmall.gif")))
         tvImageList.Images.Add(objImage)
 
-        objImage = Drawing.Image.FromFile(My.Application.Info.DirectoryPath & _
-            My.Settings.ImagePath & "\RedLightSmall.gif")
+        objImage = Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(My.Application.Info.DirectoryPath & _
+            My.Settings.ImagePath & "\RedLightSmall.gif")))
         tvImageList.Images.Add(objImage)
 
-        objImage = Drawing.Image.FromFile(My.Application.Info.DirectoryPath & _
-           My.Settings.ImagePath & "\GreyLightSmall.gif")
+        objImage = Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(My.Application.Info.DirectoryPath & _
+           My.Settings.ImagePath & "\GreyLightSmall.gif")))
         tvImageList.Images.Add(objImage)
 
         frmMain.tvRecentProjects.ImageList = tvImageList
