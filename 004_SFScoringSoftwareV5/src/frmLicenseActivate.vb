@@ -1,7 +1,7 @@
 Option Compare Text
 
 Public Class frmLicenseActivate
-    Private p_AuthToken As String = "YOUR-AUTH-TOKEN"
+    Private p_AuthToken As String = "YOUR-LICENSE-AUTH-TOKEN"
 
     Private Sub cmdRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRegister.Click
         Windows.Forms.Cursor.Current = Cursors.WaitCursor

@@ -74,7 +74,333 @@ Module modScoring
     End Sub
 #End Region
 
+#Region "Scoring Functions"
+    ''' <summary>
+    ''' Scores survey responses through the scoring library of the current survey's scoring module.
+    ''' bRescoreProject: the DQE/MDE run. Every stored record of the current project is scored again
+    ''' with the project's present settings, its scores are written back, and the project's DQE
+    ''' status is set: passed when every record has both summary scores (PCS and MCS), else failed.
+    ''' bScoreCurrentRecord: scores the record held in oCurrentSurvey's items for oCurrentMember;
+    ''' the scores are left in dicResults for SaveSurveyData.
+    ''' bDecrementCredits: takes one credit of the survey, and one of each add-on scored, for that
+    ''' record.
+    ''' </summary>
+    Public Sub ScoreSurvey(ByVal bRescoreProject As Boolean, ByVal bScoreCurrentRecord As Boolean, ByVal bDecrementCredits As Boolean)
+        If bScoreCurrentRecord Then
+            ScoreResponses()
+            If bDecrementCredits Then
+                DecrementCreditsForSurveyID(oCurrentProject.SurveyID, 1)
+                If dicResults.Exists(MEDICAL_EXPENDITURE) Then DecrementCreditsForProductID(7, 1)
+                If dicResults.Exists("MHEnhancedScore") Then DecrementCreditsForProductID(8, 1)
+                If oCurrentSurvey.HasPainEnhanced And dicResults.Exists("PAINIMPACTSUMSCORE") Then DecrementCreditsForProductID(9, 1)
+            End If
+        End If
+
+        If bRescoreProject Then
+            Dim oDBGeneral As New DBGeneral
+            Dim dtRecords As DataTable
+            Dim bSatisfactoryDataQuality As Boolean = True
+
+            dtRecords = oDBGeneral.getDBRecords("SELECT SurveyData.*, Member.DateOfBirth, Member.Gender FROM SurveyData LEFT OUTER JOIN Member ON SurveyData.SystemUserID = Member.SystemUserID", oCurrentProject.ProjectPath)
+            OpenConnection(oCurrentProject.ProjectPath)
+            For Each oRow As DataRow In dtRecords.Rows
+                For Each oScale As Scale In oCurrentSurvey.Scales
+                    For Each oItem As Item In oScale.Items
+                        oItem.ResponseValue = IIf(IsDBNull(oRow(oItem.ItemName)), CInt(QM_MISSING), oRow(oItem.ItemName))
+                    Next
+                Next
+                oCurrentSurvey.SurveyDate = oRow("SurveyDate")
+                oCurrentMember = New Member
+                oCurrentMember.DOB = IIf(IsDBNull(oRow("DateOfBirth")), String.Empty, oRow("DateOfBirth").ToString)
+                oCurrentMember.Gender = IIf(IsDBNull(oRow("Gender")), String.Empty, oRow("Gender").ToString)
+
+                ScoreResponses()
+                If Not (dicResults.Exists(PCS) And dicResults.Exists(MCS)) Then bSatisfactoryDataQuality = False
+
+                Dim cmdUpdate As SqlCeCommand = NewCommand()
+                Dim sbUpdate As New StringBuilder
+                For Each sColumn As String In GetScoreColumns()
+                    If sbUpdate.Length > 0 Then sbUpdate.Append(", ")
+                    sbUpdate.Append(sColumn & " = @" & sColumn)
+                    cmdUpdate.Parameters.Add("@" & sColumn, SqlDbType.Float)
+                    cmdUpdate.Parameters("@" & sColumn).Value = IIf(dicResults.Exists(sColumn), dicResults(sColumn), DBNull.Value)
+                Next
+                cmdUpdate.CommandText = "UPDATE SurveyData SET " & sbUpdate.ToString & " WHERE SystemRecordID = @SystemRecordID"
+                cmdUpdate.Parameters.Add("@SystemRecordID", SqlDbType.UniqueIdentifier)
+                cmdUpdate.Parameters("@SystemRecordID").Value = oRow("SystemRecordID")
+                cmdUpdate.ExecuteNonQuery()
+                cmdUpdate.Dispose()
+            Next
+            UpdateProjectDQEStatus(GetDQEStatus(bSatisfactoryDataQuality))
+            ClearItemResponseData()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Writes the current record, its item responses and the scores ScoreSurvey left in
+    ''' dicResults into SurveyData on the open connection. Returns -1 when saved, 0 when not.
+    ''' </summary>
+    Public Function SaveSurveyData() As Integer
+        Dim cmdInsert As SqlCeCommand
+        Dim sColumns As String = "SystemRecordID, SystemUserID, RecordID, Age, SurveyDate, Timepoint, StartDateTime, EndDateTime, InputMethod"
+        Dim iAge As Integer = GetRespondentAge()
+        Try
+            For Each sColumn As String In GetScoreColumns()
+                sColumns &= ", " & sColumn
+            Next
+            ' The SF-10 is a children's survey and keeps the child's age in its own column as well.
+            If oCurrentSurvey.SurveyType = "SF10" Then sColumns &= ", ChildAge"
+
+            cmdInsert = NewCommand()
+            cmdInsert.CommandText = "INSERT INTO SurveyData(" & sColumns & ", CreateDate, LastUpdated) VALUES (@" & sColumns.Replace(", ", ", @") & ", getdate(), getdate())"
+            cmdInsert.Parameters.Add("@SystemRecordID", SqlDbType.UniqueIdentifier)
+            cmdInsert.Parameters.Add("@SystemUserID", SqlDbType.UniqueIdentifier)
+            cmdInsert.Parameters.Add("@RecordID", SqlDbType.NVarChar)
+            cmdInsert.Parameters.Add("@Age", SqlDbType.Int)
+            cmdInsert.Parameters.Add("@SurveyDate", SqlDbType.DateTime)
+            cmdInsert.Parameters.Add("@Timepoint", SqlDbType.NVarChar)
+            cmdInsert.Parameters.Add("@StartDateTime", SqlDbType.DateTime)
+            cmdInsert.Parameters.Add("@EndDateTime", SqlDbType.DateTime)
+            cmdInsert.Parameters.Add("@InputMethod", SqlDbType.NVarChar)
+
+            oCurrentSurvey.SystemRecordID = Guid.NewGuid()
+            cmdInsert.Parameters("@SystemRecordID").Value = oCurrentSurvey.SystemRecordID
+            cmdInsert.Parameters("@SystemUserID").Value = oCurrentMember.SystemUserID
+            cmdInsert.Parameters("@RecordID").Value = IIf(oCurrentSurvey.RecordID Is Nothing, String.Empty, oCurrentSurvey.RecordID)
+            cmdInsert.Parameters("@Age").Value = IIf(iAge = -1, DBNull.Value, iAge)
+            cmdInsert.Parameters("@SurveyDate").Value = oCurrentSurvey.SurveyDate
+            cmdInsert.Parameters("@Timepoint").Value = oCurrentSurvey.Timepoint
+            ' Only the survey form times its sessions; the other input methods leave these empty.
+            cmdInsert.Parameters("@StartDateTime").Value = IIf(oCurrentSurvey.StartDateTime = Date.MinValue, DBNull.Value, oCurrentSurvey.StartDateTime)
+            cmdInsert.Parameters("@EndDateTime").Value = IIf(oCurrentSurvey.EndDateTime = Date.MinValue, DBNull.Value, oCurrentSurvey.EndDateTime)
+            cmdInsert.Parameters("@InputMethod").Value = IIf(oCurrentSurvey.InputMethod Is Nothing, String.Empty, oCurrentSurvey.InputMethod)
+            For Each sColumn As String In GetScoreColumns()
+                cmdInsert.Parameters.Add("@" & sColumn, SqlDbType.Float)
+                cmdInsert.Parameters("@" & sColumn).Value = IIf(dicResults.Exists(sColumn), dicResults(sColumn), DBNull.Value)
+            Next
+            If oCurrentSurvey.SurveyType = "SF10" Then
+                cmdInsert.Parameters.Add("@ChildAge", SqlDbType.Int)
+                cmdInsert.Parameters("@ChildAge").Value = cmdInsert.Parameters("@Age").Value
+            End If
+            cmdInsert.ExecuteNonQuery()
+            cmdInsert.Dispose()
+
+            ' The item columns are set from the survey config, each to a whole number or NULL.
+            ExecuteSQLReturnNothing("UPDATE SurveyData SET " & GetItemResponseUpdateString() & " WHERE CONVERT(nvarchar, SystemRecordID) = '" & oCurrentSurvey.SystemRecordID.ToString & "'")
+            Return -1
+        Catch ex As Exception
+            MsgBox("Unable to save the survey data. The error returned was:  " & ex.Message, MsgBoxStyle.Exclamation, "Error Saving Survey")
+            Return 0
+        End Try
+    End Function
+#End Region
+
 #Region "Private Functions"
+    ''' <summary>
+    ''' Scores the item responses of oCurrentSurvey for oCurrentMember into dicResults, keyed by
+    ''' SurveyData column. An unanswered item, or one whose answer is not among its responses,
+    ''' goes to the library as missing. Scores the library could not compute, and those the
+    ''' survey, the project or the licence does not give, are left out.
+    ''' </summary>
+    Private Sub ScoreResponses()
+        Dim oResults As New Dictionary(Of String, Double)
+        Dim colScoreColumns As List(Of String) = GetScoreColumns()
+
+        dicResponses.RemoveAll()
+        dicResults.RemoveAll()
+        For Each oScale As Scale In oCurrentSurvey.Scales
+            For Each oItem As Item In oScale.Items
+                If oItem.ResponseIsInRange(oItem.ResponseValue) Then
+                    dicResponses.Add(oItem.ItemName, oItem.ResponseValue)
+                Else
+                    dicResponses.Add(oItem.ItemName, CInt(QM_MISSING))
+                End If
+            Next
+        Next
+
+        Select Case oCurrentSurvey.ScoringModule
+            Case "SF36"
+                oSF36Scoring = New SF36Class
+                With oSF36Scoring
+                    .norms = GetNormID(oCurrentProject.NormSet)
+                    .recall_period = oCurrentProject.RecallPeriodID
+                    .estim_rule = oCurrentProject.ScoringMethodID
+                    If oCurrentProject.IncludeObliqueFlag Then .alt_component_rule = 1
+                    .clear()
+                    .responses = GetLibraryResponses()
+                    .score()
+                    oResults = .results
+                End With
+            Case "SF36v2"
+                oSF36v2Scoring = New SF36V2Class
+                With oSF36v2Scoring
+                    .norms = GetNormID(oCurrentProject.NormSet)
+                    .recall_period = oCurrentProject.RecallPeriodID
+                    .estim_rule = oCurrentProject.ScoringMethodID
+                    If oCurrentProject.IncludeObliqueFlag Then .alt_component_rule = 1
+                    .Clear()
+                    .responses = GetLibraryResponses()
+                    .score()
+                    oResults = .results
+                End With
+            Case "SF12"
+                oSF12Scoring = New SF12Class
+                With oSF12Scoring
+                    .norms = GetNormID(oCurrentProject.NormSet)
+                    .recall_period = oCurrentProject.RecallPeriodID
+                    .estim_rule = oCurrentProject.ScoringMethodID
+                    .clear()
+                    .responses = GetLibraryResponses()
+                    .score()
+                    oResults = .results
+                End With
+            Case "SF12v2"
+                oSF12v2Scoring = New SF12v2Class
+                With oSF12v2Scoring
+                    .norms = GetNormID(oCurrentProject.NormSet)
+                    .recall_period = oCurrentProject.RecallPeriodID
+                    .estim_rule = oCurrentProject.ScoringMethodID
+                    .clear()
+                    .responses = GetLibraryResponses()
+                    .score()
+                    oResults = .results
+                End With
+            Case "SF8"
+                oSF8Scoring = New SF8Class
+                With oSF8Scoring
+                    .recall_period = oCurrentProject.RecallPeriodID
+                    .estim_rule = oCurrentProject.ScoringMethodID
+                    .Clear()
+                    .responses = GetLibraryResponses()
+                    .score()
+                    oResults = .results
+                End With
+                oResults(PCS) = oResults(PCS8)
+                oResults(MCS) = oResults(MCS8)
+            Case "SF10"
+                Dim oSF10Scoring As New SF10Scoring.SF10Scoring
+                oSF10Scoring.SetResponses(dicResponses("PFSOME"), dicResponses("PFBEND"), dicResponses("RPKIND"), dicResponses("REBKIND"), dicResponses("BPGLOBAL"), _
+                                          dicResponses("SEFRND2"), dicResponses("SESELF"), dicResponses("GHLSHLTH"), dicResponses("MHUPSET"), dicResponses("BECLUMSY"))
+                If oSF10Scoring.ResponsesSet Then
+                    oSF10Scoring.ScoreItems()
+                    If oSF10Scoring.Scored Then
+                        oResults("PHS") = oSF10Scoring.PHS10Score
+                        oResults("PSS") = oSF10Scoring.PSS10Score
+                    End If
+                End If
+            Case "ACT"
+                Dim oACTScoring As New ACTScoring
+                oACTScoring.SetResponses(dicResponses("ACT1"), dicResponses("ACT2"), dicResponses("ACT3"), dicResponses("ACT4"), dicResponses("ACT5"))
+                oACTScoring.Score()
+                If oACTScoring.Scored Then oResults("ACTScore") = oACTScoring.ACTScore
+            Case "HIT6"
+                Dim oHIT6Scoring As New HIT6Scoring
+                oHIT6Scoring.SetResponses(dicResponses("HIT1"), dicResponses("HIT2"), dicResponses("HIT3"), dicResponses("HIT4"), dicResponses("HIT5"), dicResponses("HIT6"))
+                oHIT6Scoring.Score()
+                If oHIT6Scoring.Scored Then oResults("HITScore") = oHIT6Scoring.HITScore
+            Case "RIS6"
+                Dim oRIS6Scoring As New RIS6Scoring
+                oRIS6Scoring.SetResponses(dicResponses("RIS1"), dicResponses("RIS2"), dicResponses("RIS3"), dicResponses("RIS4"), dicResponses("RIS5"), dicResponses("RIS6"))
+                oRIS6Scoring.Score()
+                If oRIS6Scoring.Scored Then oResults("RIS6Score") = oRIS6Scoring.RIS6Score
+            Case "MOSSleep6", "MOSSleep6Revised2010"
+                Dim oMOSSleep As Object = IIf(oCurrentSurvey.ScoringModule = "MOSSleep6", New RALDAFEN.MOSSleep6, New RALDAFEN.MOSSleep6Revised2010)
+                oMOSSleep.SetResponses(dicResponses("SLEEP4"), dicResponses("SLEEP5"), dicResponses("SLEEP7"), dicResponses("SLEEP8"), dicResponses("SLEEP9"), dicResponses("SLEEP12"))
+                oMOSSleep.ScoreItems()
+                oResults("SLP_I6_NBS") = oMOSSleep.SLP_I6_NBS
+            Case "MOSSleep12", "MOSSleep12Revised2010"
+                Dim oMOSSleep As Object = IIf(oCurrentSurvey.ScoringModule = "MOSSleep12", New RALDAFEN.MOSSleep12, New RALDAFEN.MOSSleep12Revised2010)
+                oMOSSleep.SetResponses(dicResponses("SLEEP1"), dicResponses("SLEEP2"), dicResponses("SLEEP3"), dicResponses("SLEEP4"), dicResponses("SLEEP5"), dicResponses("SLEEP6"), _
+                                       dicResponses("SLEEP7"), dicResponses("SLEEP8"), dicResponses("SLEEP9"), dicResponses("SLEEP10"), dicResponses("SLEEP11"), dicResponses("SLEEP12"))
+                oMOSSleep.ScoreItems()
+                ' Each score the survey type stores is read from the property of its name.
+                For Each sColumn As String In colScoreColumns
+                    oResults(sColumn) = CallByName(oMOSSleep, sColumn, CallType.Get)
+                Next
+        End Select
+
+        ' The pain impact items are the PIQ6 itself, or the add-on of a pain-enhanced set, where the
+        ' SF-36v2 asks the first of them as BP01.
+        If colScoreColumns.Contains("PAINIMPACTSUMSCORE") Then
+            Dim oPainImpactScoring As New PainImpactScoring.PainImpactScoring
+            oPainImpactScoring.SetResponses(IIf(dicResponses.Exists("FPain1"), dicResponses("FPain1"), dicResponses("BP01")), dicResponses("FPain2"), dicResponses("FPain3"), _
+                                            dicResponses("FPain4"), dicResponses("FPain5"), dicResponses("FPain6"))
+            oPainImpactScoring.ScoreItems()
+            oResults("PAINIMPACTSUMSCORE") = oPainImpactScoring.PainImpactSumScore
+            oResults("PAINIMPACTWMLSCORE") = oPainImpactScoring.PainImpactWMLScore
+        End If
+
+        ' The libraries give -1 for a score they could not compute.
+        For Each sColumn As String In colScoreColumns
+            If oResults.ContainsKey(sColumn) AndAlso oResults(sColumn) <> CInt(QM_MISSING) Then
+                dicResults.Add(sColumn, oResults(sColumn))
+            End If
+        Next
+
+        If colScoreColumns.Contains(MEDICAL_EXPENDITURE) And dicResults.Exists(PCS) And dicResults.Exists(MCS) Then
+            Dim dMedicalExpenditure As Double = CalculateMedicalExpenditure(dicResults(PCS), dicResults(MCS), GetRespondentAge(), oCurrentMember.Gender)
+            If dMedicalExpenditure <> 0.0 Then dicResults.Add(MEDICAL_EXPENDITURE, dMedicalExpenditure)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The SurveyData score columns of the current survey type, with the utility index, RCI, the
+    ''' oblique scores and the add-ons only where the survey has them, the project asks for them and
+    ''' the licence allows them.
+    ''' </summary>
+    Private Function GetScoreColumns() As List(Of String)
+        Dim colColumns As New List(Of String)
+        Select Case oCurrentSurvey.SurveyType
+            Case "SF"
+                colColumns.AddRange(New String() {PF, RP, BP, GH, VT, SF, RE, MH, PF_NBS, RP_NBS, BP_NBS, GH_NBS, VT_NBS, SF_NBS, RE_NBS, MH_NBS, PCS, MCS})
+                If oCurrentSurvey.HasUtilityIndex And HasUtilityIndexForSurveyID(oCurrentProject.SurveyID) Then colColumns.Add(UTIL)
+                If oCurrentSurvey.HasUtilityIndex_R2 And HasUtilityIndexForSurveyID(oCurrentProject.SurveyID) Then colColumns.Add(UTIL_R2)
+                If oCurrentSurvey.HasRCI And HasRCIForSurveyID(oCurrentProject.SurveyID) Then colColumns.Add(RCI)
+                If oCurrentSurvey.HasOblique And oCurrentProject.IncludeObliqueFlag Then colColumns.AddRange(New String() {PCS_OBL, MCS_OBL})
+                If oCurrentProject.MedicalExpenditureFlag And HasCreditsForProductID(7, 1, False) Then colColumns.Add(MEDICAL_EXPENDITURE)
+                If oCurrentSurvey.HasMHEnhanced And HasCreditsForProductID(8, 1, False) Then colColumns.Add("MHEnhancedScore")
+                If oCurrentSurvey.HasPainEnhanced And HasCreditsForProductID(9, 1, False) Then colColumns.AddRange(New String() {"PAINIMPACTSUMSCORE", "PAINIMPACTWMLSCORE"})
+            Case "SF10"
+                colColumns.AddRange(New String() {"PHS", "PSS"})
+            Case "PIQ6"
+                colColumns.AddRange(New String() {"PAINIMPACTSUMSCORE", "PAINIMPACTWMLSCORE"})
+            Case "ACT"
+                colColumns.Add("ACTScore")
+            Case "HIT6"
+                colColumns.Add("HITScore")
+            Case "RIS6"
+                colColumns.Add("RIS6Score")
+            Case "MOSSleep6", "MOSSleep6Revised2010"
+                colColumns.Add("SLP_I6_NBS")
+            Case "MOSSleep12"
+                colColumns.AddRange(New String() {"SLP_I6_NBS", "SLP_I9_NBS"})
+            Case "MOSSleep12Revised2010"
+                colColumns.AddRange(New String() {"SLP_D_NBS", "SLP_SN_NBS", "SLP_SOB_NBS", "SLP_ADQ_NBS", "SLP_SM_NBS", "SLP_I6_NBS", "SLP_I9_NBS", "SLPOP1"})
+        End Select
+        Return colColumns
+    End Function
+
+    ''' <summary>
+    ''' The item responses as the SF scoring classes take them.
+    ''' </summary>
+    Private Function GetLibraryResponses() As Dictionary(Of String, Double)
+        Dim oResponses As New Dictionary(Of String, Double)
+        For Each sItemName As String In dicResponses.Keys
+            oResponses.Add(sItemName, dicResponses(sItemName))
+        Next
+        Return oResponses
+    End Function
+
+    ''' <summary>
+    ''' The respondent's age at the survey date, or -1 when the date of birth is not known.
+    ''' </summary>
+    Private Function GetRespondentAge() As Integer
+        If IsProperDateFormat(oCurrentMember.DOB) Then
+            Return CInt(Age(oCurrentMember.DOB, oCurrentSurvey.SurveyDate))
+        End If
+        Return -1
+    End Function
+
     'Gathers together all the responses for all the elements and divides it into "," seperated
     'strings for easy retrieval for reports.
     Private Function GetItemResponseUpdateString() As String

@@ -7,7 +7,7 @@ Public Class LicenseKey
 #Region " Class Member Declarations "
     Private p_ACTCredits As Integer = 0
     Private p_ActivationKey As String = String.Empty
-    Private p_AuthToken As String = "AUTH-TOKEN-PLACEHOLDER"
+    Private p_AuthToken As String = "YOUR-LICENSE-AUTH-TOKEN"
     Private p_DecipheredKey As String = String.Empty
     Private p_EncryptedKey As String = String.Empty
     Private p_HIT6Credits As Integer = 0
