@@ -55,4 +55,46 @@ Public Module ProgramHarness
         oTimer.Start()
     End Sub
 
+    ''' <summary>
+    ''' Enters one record in the project's data grid, as Add Record opens it once the credit check
+    ''' has passed, and saves it as the grid's Save does after its own credit check: the answers by
+    ''' item name (an item left out stays blank), the respondent when the project collects one.
+    ''' A prompt about blank or invalid answers is answered Yes. Returns whether it was saved.
+    ''' </summary>
+    Public Function EnterRecord(ByVal colAnswers As Dictionary(Of String, String), Optional ByVal sUserID As String = "", Optional ByVal sGender As String = "", _
+                                Optional ByVal sDOB As String = "", Optional ByVal dtSurveyDate As Date = Nothing, Optional ByVal sTimepoint As String = "") As Boolean
+        Dim fGrid As New frmFastDataGrid
+        Dim tGrid As Type = GetType(frmFastDataGrid)
+        With fGrid
+            .MdiParent = SFScoringSoftwareV5.My.MyProject.Forms.frmMDIMain
+            .Show()
+            Application.DoEvents()
+            For Each oCell As DataGridViewCell In .DataGridView1.Rows(0).Cells
+                Dim sItemName As String = .DataGridView1.Columns(oCell.ColumnIndex).Name
+                If colAnswers.ContainsKey(sItemName) Then oCell.Value = colAnswers(sItemName)
+            Next
+            If oCurrentProject.CollectMemberInfoFlag Then
+                .txtUserID.Text = sUserID
+                .txtLastName.Text = sUserID
+                .txtDOB.Text = sDOB
+                If sGender <> "" Then .cboGender.SelectedIndex = .cboGender.FindString(sGender)
+            End If
+            If dtSurveyDate <> Nothing Then .txtSurveyData.Value = dtSurveyDate
+            .txtTimepoint.Text = sTimepoint
+        End With
+        oCurrentSurvey.SurveyDate = Now
+        oCurrentSurvey.InputMethod = "grid"
+        AcceptNextDialog()
+        tGrid.GetMethod("ProcessSurveyForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fGrid, Nothing)
+        EnterRecord = CBool(tGrid.GetField("bDataSaved", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fGrid))
+        fGrid.Close()
+    End Function
+
+    ''' <summary>
+    ''' The current project's stored records, as the program's data layer reads them.
+    ''' </summary>
+    Public Function ReadSurveyData() As DataTable
+        Return New DBGeneral().getDBRecords("SELECT * FROM SurveyData ORDER BY CreateDate", oCurrentProject.ProjectPath)
+    End Function
+
 End Module
