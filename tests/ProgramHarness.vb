@@ -38,12 +38,14 @@ Public Module ProgramHarness
     End Function
 
     ''' <summary>
-    ''' Presses the accept button of the next modal dialog the program shows, as a user answering
-    ''' it unchanged.
+    ''' Presses the accept button of the next modal dialog the program shows within 20 seconds, as
+    ''' a user answering it unchanged.
     ''' </summary>
     Public Sub AcceptNextDialog()
         Dim oTimer As New Timer With {.Interval = 300}
+        Dim dtUntil As Date = Now.AddSeconds(20)
         AddHandler oTimer.Tick, Sub()
+                                    If Now > dtUntil Then oTimer.Stop()
                                     For Each f As Form In Application.OpenForms
                                         If f.Modal AndAlso f.AcceptButton IsNot Nothing Then
                                             oTimer.Stop()

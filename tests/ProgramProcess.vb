@@ -49,12 +49,12 @@ Public Module ProgramProcess
         End With
         Using oProcess As Process = Process.Start(oStart)
             Dim oOutput = oProcess.StandardOutput.ReadToEndAsync()
-            Dim sError As String = oProcess.StandardError.ReadToEnd()
+            Dim oError = oProcess.StandardError.ReadToEndAsync()
             If Not oProcess.WaitForExit(180000) Then
                 oProcess.Kill()
-                Assert.Fail(oTest.Name & " did not finish within 3 minutes." & vbLf & oOutput.Result)
+                Assert.Fail(oTest.Name & " did not finish within 3 minutes.")
             End If
-            If oProcess.ExitCode <> 0 Then Assert.Fail(sError & vbLf & oOutput.Result)
+            If oProcess.ExitCode <> 0 Then Assert.Fail(oError.Result & vbLf & oOutput.Result)
         End Using
         Return True
     End Function

@@ -292,17 +292,17 @@ Module modScoring
                 Dim oACTScoring As New ACTScoring
                 oACTScoring.SetResponses(dicResponses("ACT1"), dicResponses("ACT2"), dicResponses("ACT3"), dicResponses("ACT4"), dicResponses("ACT5"))
                 oACTScoring.Score()
-                If oACTScoring.Scored Then oResults("ACTScore") = oACTScoring.ACTScore
+                If oACTScoring.Scored Then oResults("ACTSCORE") = oACTScoring.ACTScore
             Case "HIT6"
                 Dim oHIT6Scoring As New HIT6Scoring
                 oHIT6Scoring.SetResponses(dicResponses("HIT1"), dicResponses("HIT2"), dicResponses("HIT3"), dicResponses("HIT4"), dicResponses("HIT5"), dicResponses("HIT6"))
                 oHIT6Scoring.Score()
-                If oHIT6Scoring.Scored Then oResults("HITScore") = oHIT6Scoring.HITScore
+                If oHIT6Scoring.Scored Then oResults("HITSCORE") = oHIT6Scoring.HITScore
             Case "RIS6"
                 Dim oRIS6Scoring As New RIS6Scoring
                 oRIS6Scoring.SetResponses(dicResponses("RIS1"), dicResponses("RIS2"), dicResponses("RIS3"), dicResponses("RIS4"), dicResponses("RIS5"), dicResponses("RIS6"))
                 oRIS6Scoring.Score()
-                If oRIS6Scoring.Scored Then oResults("RIS6Score") = oRIS6Scoring.RIS6Score
+                If oRIS6Scoring.Scored Then oResults("RIS6SCORE") = oRIS6Scoring.RIS6Score
             Case "MOSSleep6", "MOSSleep6Revised2010"
                 Dim oMOSSleep As Object = IIf(oCurrentSurvey.ScoringModule = "MOSSleep6", New RALDAFEN.MOSSleep6, New RALDAFEN.MOSSleep6Revised2010)
                 oMOSSleep.SetResponses(dicResponses("SLEEP4"), dicResponses("SLEEP5"), dicResponses("SLEEP7"), dicResponses("SLEEP8"), dicResponses("SLEEP9"), dicResponses("SLEEP12"))
@@ -365,11 +365,11 @@ Module modScoring
             Case "PIQ6"
                 colColumns.AddRange(New String() {"PAINIMPACTSUMSCORE", "PAINIMPACTWMLSCORE"})
             Case "ACT"
-                colColumns.Add("ACTScore")
+                colColumns.Add("ACTSCORE")
             Case "HIT6"
-                colColumns.Add("HITScore")
+                colColumns.Add("HITSCORE")
             Case "RIS6"
-                colColumns.Add("RIS6Score")
+                colColumns.Add("RIS6SCORE")
             Case "MOSSleep6", "MOSSleep6Revised2010"
                 colColumns.Add("SLP_I6_NBS")
             Case "MOSSleep12"
