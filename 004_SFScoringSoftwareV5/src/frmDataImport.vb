@@ -37,6 +37,154 @@ Public Class frmDataImport
     End Sub
 
     ''' <summary>
+    ''' Loads the chosen file into oInputDataTable: one text column per header field and one row
+    ''' per non-blank line. In an item column a missing-data mask, and with Validate Input on a
+    ''' value outside the item's responses, becomes an empty cell, which SaveData stores as missing.
+    ''' </summary>
+    Private Sub OpenDataFile()
+        Dim readFile As StreamReader
+        Dim sRecord As String
+        Dim sHeaderArray() As String = Nothing
+        Dim sValueArray() As String = Nothing
+        Dim sValue As String
+        Dim sInvalidRecords As String = String.Empty
+        Dim bRecordInvalid As Boolean
+        Dim iRecord As Integer = 0
+        Dim iColumn As Integer
+        Dim oFrmDelimiter As New frmDelimiter
+
+        Select Case ConfirmSaveData()
+            Case MsgBoxResult.Yes
+                SaveData()
+            Case MsgBoxResult.Cancel
+                Exit Sub
+        End Select
+        InitializeFormControls()
+
+        OpenFileDialog1.Filter = "Comma-Separated files (*.csv)|*.csv|Text files (.txt, .tab)|*.txt; *.tab|All files (*.*)|*.*"
+        OpenFileDialog1.FileName = String.Empty
+        If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then
+            Exit Sub
+        End If
+        sDataFileNamePath = OpenFileDialog1.FileName.Trim
+
+        ' frmDelimiter's Cancel sets no code, so 0 left here means no delimiter was chosen.
+        iFileFormat = 0
+        oFrmDelimiter.ShowDialog()
+        If iFileFormat = 0 Then
+            Exit Sub
+        End If
+
+        Try
+            readFile = File.OpenText(sDataFileNamePath)
+        Catch exc As Exception
+            MsgBox("Unable to open file: " & sDataFileNamePath & ".  The error encountered was as follows:" & vbCrLf & vbCrLf & exc.Message & vbCrLf & vbCrLf & "Please check the file and try again.", MsgBoxStyle.OkOnly, "Unable to open file")
+            Exit Sub
+        End Try
+        Cursor = Cursors.WaitCursor
+
+        sRecord = readFile.ReadLine
+        ' "I am not sure": a tab in the header means tab-delimited, else a comma means
+        ' comma-delimited, else the file is read as space-delimited.
+        If iFileFormat = FileFormats.Unknown And Not sRecord Is Nothing Then
+            If InStr(sRecord, TAB_DELIMITER) > 0 Then
+                iFileFormat = FileFormats.Tab
+            ElseIf InStr(sRecord, COMMA_DELIMITER) > 0 Then
+                iFileFormat = FileFormats.Comma
+            Else
+                iFileFormat = FileFormats.Space
+            End If
+        End If
+
+        oInputDataTable = New DataTable
+        Do While Not sRecord Is Nothing
+            If sRecord.Trim <> String.Empty Then
+                Select Case iFileFormat
+                    Case FileFormats.Comma
+                        sValueArray = sRecord.Split(COMMA_DELIMITER.ToCharArray)
+                    Case FileFormats.Tab
+                        sValueArray = sRecord.Split(TAB_DELIMITER.ToCharArray)
+                    Case FileFormats.Space
+                        sValueArray = SplitOnSpace(sRecord)
+                End Select
+                ' SplitOnSpace returns Nothing for a line without a space: one field.
+                If sValueArray Is Nothing Then sValueArray = New String() {sRecord}
+                For iColumn = 0 To sValueArray.Length - 1
+                    sValueArray(iColumn) = sValueArray(iColumn).Trim
+                Next
+
+                If sHeaderArray Is Nothing Then
+                    sHeaderArray = sValueArray
+                    For Each sValue In sHeaderArray
+                        Try
+                            oInputDataTable.Columns.Add(sValue)
+                        Catch exc As DuplicateNameException
+                            MsgBox("The Datafile specified (" & sDataFileNamePath & ") has more than one column header named " & """" & sValue & """.  Please correct your data file and try again.", MsgBoxStyle.OkOnly, "Duplicate Column Header")
+                            readFile.Close()
+                            InitializeFormControls()
+                            Exit Sub
+                        End Try
+                    Next
+                Else
+                    iRecord += 1
+                    If sValueArray.Length > sHeaderArray.Length Then
+                        MsgBox("The Datafile specified (" & sDataFileNamePath & ") has more values than column headers in " & RECORD_HEADER & " " & iRecord.ToString & ".  Please correct your data file and try again.", MsgBoxStyle.OkOnly, "Invalid Data File")
+                        readFile.Close()
+                        InitializeFormControls()
+                        Exit Sub
+                    End If
+                    oDataRow = oInputDataTable.Rows.Add(sValueArray)
+
+                    ' The record is loaded into the survey's items to test each item column: a
+                    ' short record's missing values are Nothing. FoundInDataSet is False where
+                    ' the text is not a whole number.
+                    ReDim Preserve sValueArray(sHeaderArray.Length - 1)
+                    oCurrentSurvey.ClearResponses()
+                    Call GetSurveyResponses(sHeaderArray, sValueArray)
+                    bRecordInvalid = False
+                    For Each oScale As Scale In oCurrentSurvey.Scales
+                        For Each oItem As Item In oScale.Items
+                            If oInputDataTable.Columns.Contains(oItem.ItemName) Then
+                                sValue = oDataRow(oItem.ItemName).ToString
+                                If IsInMissingDataMasks(sValue) Then
+                                    oDataRow(oItem.ItemName) = String.Empty
+                                ElseIf bValidateInput And sValue <> String.Empty AndAlso (Not oItem.FoundInDataSet OrElse Not oItem.ResponseIsInRange(oItem.ResponseValue)) Then
+                                    oDataRow(oItem.ItemName) = String.Empty
+                                    bRecordInvalid = True
+                                End If
+                            End If
+                        Next
+                    Next
+                    If bRecordInvalid Then
+                        sInvalidRecords &= iRecord.ToString & ", "
+                    End If
+                End If
+            End If
+            sRecord = readFile.ReadLine
+        Loop
+        readFile.Close()
+
+        If oInputDataTable.Rows.Count = 0 Then
+            MsgBox("File has no data")
+            InitializeFormControls()
+            Exit Sub
+        End If
+
+        dgDataGrid.DataSource = oInputDataTable
+        ' The count includes the header line; SaveData shows it less one.
+        readFile = File.OpenText(sDataFileNamePath)
+        iLineCount = GetNumberOfLines(readFile, iFileFormat)
+        readFile.Close()
+        lblDatafile.Text = sDataFileNamePath
+        Cursor = Cursors.Default
+        cmdSave.Enabled = True
+
+        If sInvalidRecords <> String.Empty Then
+            MsgBox("Response values that are not valid for their items will be treated as missing in " & RECORD_HEADER & "(s) " & sInvalidRecords.Substring(0, sInvalidRecords.Length - 2) & ".", MsgBoxStyle.OkOnly, "Invalid Response Values")
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Prompts only when data is scored but unsaved; otherwise returns No without asking.
     ''' </summary>
     Private Function ConfirmSaveData() As MsgBoxResult
@@ -196,6 +344,7 @@ Public Class frmDataImport
             oCurrentSurvey.InputMethod = "import"
             dgCellCollection = New DataGridViewCellCollection(dgRow)
             dgCellCollection = dgRow.Cells
+            oCurrentSurvey.ClearResponses()
             Call GetSurveyResponses(dgCellCollection)
             'Check that there are enough credits to score the survey
             If HasCreditsForSurveyID(oCurrentProject.SurveyID, 1, False) Then
