@@ -135,11 +135,10 @@ Public Class frmDataImport
                     End If
                     oDataRow = oInputDataTable.Rows.Add(sValueArray)
 
-                    ' The record is loaded into the survey's items to test each item column: a
-                    ' short record's missing values are Nothing. FoundInDataSet is False where
-                    ' the text is not a whole number.
+                    ' The record is loaded into the items of its columns to test them: a short
+                    ' record's missing values are Nothing. FoundInDataSet is False where the
+                    ' text does not convert to a number.
                     ReDim Preserve sValueArray(sHeaderArray.Length - 1)
-                    oCurrentSurvey.ClearResponses()
                     Call GetSurveyResponses(sHeaderArray, sValueArray)
                     bRecordInvalid = False
                     For Each oScale As Scale In oCurrentSurvey.Scales
