@@ -132,6 +132,7 @@ Module modScoring
                 cmdUpdate.Dispose()
             Next
             UpdateProjectDQEStatus(GetDQEStatus(bSatisfactoryDataQuality))
+            CloseConnection()
             ClearItemResponseData()
         End If
     End Sub
