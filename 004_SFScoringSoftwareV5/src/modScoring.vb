@@ -222,60 +222,19 @@ Module modScoring
         Select Case oCurrentSurvey.ScoringModule
             Case "SF36"
                 oSF36Scoring = New SF36Class
-                With oSF36Scoring
-                    .norms = GetNormID(oCurrentProject.NormSet)
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    If oCurrentProject.IncludeObliqueFlag Then .alt_component_rule = 1
-                    .clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF36Scoring)
             Case "SF36v2"
                 oSF36v2Scoring = New SF36V2Class
-                With oSF36v2Scoring
-                    .norms = GetNormID(oCurrentProject.NormSet)
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    If oCurrentProject.IncludeObliqueFlag Then .alt_component_rule = 1
-                    .Clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF36v2Scoring)
             Case "SF12"
                 oSF12Scoring = New SF12Class
-                With oSF12Scoring
-                    .norms = GetNormID(oCurrentProject.NormSet)
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    .clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF12Scoring)
             Case "SF12v2"
                 oSF12v2Scoring = New SF12v2Class
-                With oSF12v2Scoring
-                    .norms = GetNormID(oCurrentProject.NormSet)
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    .clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF12v2Scoring)
             Case "SF8"
                 oSF8Scoring = New SF8Class
-                With oSF8Scoring
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    .Clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF8Scoring)
                 oResults(PCS) = oResults(PCS8)
                 oResults(MCS) = oResults(MCS8)
             Case "SF10"
@@ -343,6 +302,24 @@ Module modScoring
             If dMedicalExpenditure <> 0.0 Then dicResults.Add(MEDICAL_EXPENDITURE, dMedicalExpenditure)
         End If
     End Sub
+
+    ''' <summary>
+    ''' Scores dicResponses through one of the SF scoring classes with the current project's norms,
+    ''' recall period, missing-data rule and, for the SF-36 classes, oblique component scores.
+    ''' The SF-8 takes no norms.
+    ''' </summary>
+    Private Function ScoreSFResponses(ByVal oSFScoring As Object) As Dictionary(Of String, Double)
+        With oSFScoring
+            If Not TypeOf oSFScoring Is SF8Class Then .norms = GetNormID(oCurrentProject.NormSet)
+            .recall_period = oCurrentProject.RecallPeriodID
+            .estim_rule = oCurrentProject.ScoringMethodID
+            If oCurrentProject.IncludeObliqueFlag And (TypeOf oSFScoring Is SF36Class Or TypeOf oSFScoring Is SF36V2Class) Then .alt_component_rule = 1
+            .Clear()
+            .responses = GetLibraryResponses()
+            .score()
+            Return .results
+        End With
+    End Function
 
     ''' <summary>
     ''' The SurveyData score columns of the current survey type, with the utility index, RCI, the
