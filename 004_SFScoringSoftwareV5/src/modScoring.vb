@@ -132,6 +132,7 @@ Module modScoring
                 cmdUpdate.Dispose()
             Next
             UpdateProjectDQEStatus(GetDQEStatus(bSatisfactoryDataQuality))
+            CloseConnection()
             ClearItemResponseData()
         End If
     End Sub
@@ -221,60 +222,19 @@ Module modScoring
         Select Case oCurrentSurvey.ScoringModule
             Case "SF36"
                 oSF36Scoring = New SF36Class
-                With oSF36Scoring
-                    .norms = GetNormID(oCurrentProject.NormSet)
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    If oCurrentProject.IncludeObliqueFlag Then .alt_component_rule = 1
-                    .clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF36Scoring)
             Case "SF36v2"
                 oSF36v2Scoring = New SF36V2Class
-                With oSF36v2Scoring
-                    .norms = GetNormID(oCurrentProject.NormSet)
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    If oCurrentProject.IncludeObliqueFlag Then .alt_component_rule = 1
-                    .Clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF36v2Scoring)
             Case "SF12"
                 oSF12Scoring = New SF12Class
-                With oSF12Scoring
-                    .norms = GetNormID(oCurrentProject.NormSet)
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    .clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF12Scoring)
             Case "SF12v2"
                 oSF12v2Scoring = New SF12v2Class
-                With oSF12v2Scoring
-                    .norms = GetNormID(oCurrentProject.NormSet)
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    .clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF12v2Scoring)
             Case "SF8"
                 oSF8Scoring = New SF8Class
-                With oSF8Scoring
-                    .recall_period = oCurrentProject.RecallPeriodID
-                    .estim_rule = oCurrentProject.ScoringMethodID
-                    .Clear()
-                    .responses = GetLibraryResponses()
-                    .score()
-                    oResults = .results
-                End With
+                oResults = ScoreSFResponses(oSF8Scoring)
                 oResults(PCS) = oResults(PCS8)
                 oResults(MCS) = oResults(MCS8)
             Case "SF10"
@@ -292,17 +252,17 @@ Module modScoring
                 Dim oACTScoring As New ACTScoring
                 oACTScoring.SetResponses(dicResponses("ACT1"), dicResponses("ACT2"), dicResponses("ACT3"), dicResponses("ACT4"), dicResponses("ACT5"))
                 oACTScoring.Score()
-                If oACTScoring.Scored Then oResults("ACTScore") = oACTScoring.ACTScore
+                If oACTScoring.Scored Then oResults("ACTSCORE") = oACTScoring.ACTScore
             Case "HIT6"
                 Dim oHIT6Scoring As New HIT6Scoring
                 oHIT6Scoring.SetResponses(dicResponses("HIT1"), dicResponses("HIT2"), dicResponses("HIT3"), dicResponses("HIT4"), dicResponses("HIT5"), dicResponses("HIT6"))
                 oHIT6Scoring.Score()
-                If oHIT6Scoring.Scored Then oResults("HITScore") = oHIT6Scoring.HITScore
+                If oHIT6Scoring.Scored Then oResults("HITSCORE") = oHIT6Scoring.HITScore
             Case "RIS6"
                 Dim oRIS6Scoring As New RIS6Scoring
                 oRIS6Scoring.SetResponses(dicResponses("RIS1"), dicResponses("RIS2"), dicResponses("RIS3"), dicResponses("RIS4"), dicResponses("RIS5"), dicResponses("RIS6"))
                 oRIS6Scoring.Score()
-                If oRIS6Scoring.Scored Then oResults("RIS6Score") = oRIS6Scoring.RIS6Score
+                If oRIS6Scoring.Scored Then oResults("RIS6SCORE") = oRIS6Scoring.RIS6Score
             Case "MOSSleep6", "MOSSleep6Revised2010"
                 Dim oMOSSleep As Object = IIf(oCurrentSurvey.ScoringModule = "MOSSleep6", New RALDAFEN.MOSSleep6, New RALDAFEN.MOSSleep6Revised2010)
                 oMOSSleep.SetResponses(dicResponses("SLEEP4"), dicResponses("SLEEP5"), dicResponses("SLEEP7"), dicResponses("SLEEP8"), dicResponses("SLEEP9"), dicResponses("SLEEP12"))
@@ -344,6 +304,24 @@ Module modScoring
     End Sub
 
     ''' <summary>
+    ''' Scores dicResponses through one of the SF scoring classes with the current project's norms,
+    ''' recall period, missing-data rule and, for the SF-36 classes, oblique component scores.
+    ''' The SF-8 takes no norms.
+    ''' </summary>
+    Private Function ScoreSFResponses(ByVal oSFScoring As Object) As Dictionary(Of String, Double)
+        With oSFScoring
+            If Not TypeOf oSFScoring Is SF8Class Then .norms = GetNormID(oCurrentProject.NormSet)
+            .recall_period = oCurrentProject.RecallPeriodID
+            .estim_rule = oCurrentProject.ScoringMethodID
+            If oCurrentProject.IncludeObliqueFlag And (TypeOf oSFScoring Is SF36Class Or TypeOf oSFScoring Is SF36V2Class) Then .alt_component_rule = 1
+            .Clear()
+            .responses = GetLibraryResponses()
+            .score()
+            Return .results
+        End With
+    End Function
+
+    ''' <summary>
     ''' The SurveyData score columns of the current survey type, with the utility index, RCI, the
     ''' oblique scores and the add-ons only where the survey has them, the project asks for them and
     ''' the licence allows them.
@@ -365,11 +343,11 @@ Module modScoring
             Case "PIQ6"
                 colColumns.AddRange(New String() {"PAINIMPACTSUMSCORE", "PAINIMPACTWMLSCORE"})
             Case "ACT"
-                colColumns.Add("ACTScore")
+                colColumns.Add("ACTSCORE")
             Case "HIT6"
-                colColumns.Add("HITScore")
+                colColumns.Add("HITSCORE")
             Case "RIS6"
-                colColumns.Add("RIS6Score")
+                colColumns.Add("RIS6SCORE")
             Case "MOSSleep6", "MOSSleep6Revised2010"
                 colColumns.Add("SLP_I6_NBS")
             Case "MOSSleep12"
