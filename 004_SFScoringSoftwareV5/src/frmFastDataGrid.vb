@@ -554,6 +554,7 @@ Public Class frmFastDataGrid
 
             If bDataSaved Then
                 'replace the saved row with a new empty row
+                oCurrentMember = New Member
                 DataGridView1.Rows.RemoveAt(0)
                 DataGridView1.Rows.Add()
                 Me.txtUserRecordID.Text = ""

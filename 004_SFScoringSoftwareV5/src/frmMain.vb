@@ -148,7 +148,7 @@ Public Class frmMain
         Dim mnuContext As New ContextMenu
         ' Show different menus depending on which type of node is clicked. 
         ' List of Projects - Refresh  
-        ' Project - Manage Project, Delete Project
+        ' Project - Manage Project, View Reports, Take Survey, Delete Project
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Dim trClickedNode As TreeNode = tvRecentProjects.GetNodeAt(e.X, e.Y)
 
@@ -159,8 +159,8 @@ Public Class frmMain
                 ' SelectedNode, not the click position.
                 tvRecentProjects.SelectedNode = trClickedNode
             End If
-            ' Level 1 (the list root) offers Refresh, level 2 (a project) offers Manage and
-            ' Delete, and deeper nodes get no menu.
+            ' Level 1 (the list root) offers Refresh, level 2 (a project) offers Manage, View
+            ' Reports, Take Survey and Delete, and deeper nodes get no menu.
             Select Case NodeLevel(trClickedNode)
                 Case 1
                     mnuContext.MenuItems.Clear()
@@ -170,6 +170,8 @@ Public Class frmMain
 
                     mnuContext.MenuItems.Clear()
                     mnuContext.MenuItems.Add("Manage Project", New EventHandler(AddressOf OpenProject_Clicked))
+                    mnuContext.MenuItems.Add("View Reports", New EventHandler(AddressOf ViewReports_Clicked))
+                    mnuContext.MenuItems.Add("Take Survey", New EventHandler(AddressOf TakeSurvey_Clicked))
                     mnuContext.MenuItems.Add("Delete Project", New EventHandler(AddressOf DeleteProject_Clicked))
                     mnuContext.Show(Me.tvRecentProjects, New Point(e.X, e.Y))
 

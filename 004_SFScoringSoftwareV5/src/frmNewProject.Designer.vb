@@ -24,6 +24,7 @@ Partial Class frmNewProject
         Me.Label2 = New System.Windows.Forms.Label
         Me.cboSurvey = New System.Windows.Forms.ComboBox
         Me.btnCreateProject = New System.Windows.Forms.Button
+        Me.btnCreateProjectandEnterData = New System.Windows.Forms.Button
         Me.cboRecall = New System.Windows.Forms.ComboBox
         Me.Label3 = New System.Windows.Forms.Label
         Me.cboNorms = New System.Windows.Forms.ComboBox
@@ -101,6 +102,16 @@ Partial Class frmNewProject
         Me.btnCreateProject.TabIndex = 10
         Me.btnCreateProject.Text = "Save"
         Me.btnCreateProject.UseVisualStyleBackColor = True
+        '
+        'btnCreateProjectandEnterData
+        '
+        Me.btnCreateProjectandEnterData.BackColor = System.Drawing.SystemColors.ButtonFace
+        Me.btnCreateProjectandEnterData.Location = New System.Drawing.Point(20, 601)
+        Me.btnCreateProjectandEnterData.Name = "btnCreateProjectandEnterData"
+        Me.btnCreateProjectandEnterData.Size = New System.Drawing.Size(140, 27)
+        Me.btnCreateProjectandEnterData.TabIndex = 34
+        Me.btnCreateProjectandEnterData.Text = "Save and Enter Data"
+        Me.btnCreateProjectandEnterData.UseVisualStyleBackColor = True
         '
         'cboRecall
         '
@@ -392,6 +403,7 @@ Partial Class frmNewProject
         Me.Controls.Add(Me.cboRecall)
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.btnCreateProject)
+        Me.Controls.Add(Me.btnCreateProjectandEnterData)
         Me.Controls.Add(Me.cboSurvey)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.txtProjectName)
@@ -414,6 +426,7 @@ Partial Class frmNewProject
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents cboSurvey As System.Windows.Forms.ComboBox
     Friend WithEvents btnCreateProject As System.Windows.Forms.Button
+    Friend WithEvents btnCreateProjectandEnterData As System.Windows.Forms.Button
     Friend WithEvents cboRecall As System.Windows.Forms.ComboBox
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents cboNorms As System.Windows.Forms.ComboBox

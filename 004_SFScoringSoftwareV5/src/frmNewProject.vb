@@ -44,7 +44,7 @@ Public Class frmNewProject
             radCollectMemberInfo_yes.Checked = oCurrentProject.CollectMemberInfoFlag
             txtProjectDescription.Text = oCurrentProject.ProjectDescription
             cboSurvey.Enabled = False
-            txtBenchmarks.Text = oCurrentProject.ProjectBenchmarks.GetDelimetedBenchmarkList
+            btnCreateProjectandEnterData.Visible = False
 
             ' Both buttons are set because clearing one radio button does not check the other.
             radMedicalExpenditure_yes.Checked = oCurrentProject.MedicalExpenditureFlag
@@ -124,6 +124,8 @@ Public Class frmNewProject
             If iSelectedIndex <> -1 Then
                 cboNorms.SelectedIndex = iSelectedIndex
             End If
+            ' Filled last: binding cboRecall clears the box while cboNorms is still empty.
+            txtBenchmarks.Text = oCurrentProject.ProjectBenchmarks.GetDelimetedBenchmarkList
 
             ' PIQ-R projects never collect respondent information, so the option is forced to No
             ' and locked.
@@ -179,7 +181,7 @@ Public Class frmNewProject
     End Sub
 
 
-    Private Sub btnCreateProjectandEnterData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnCreateProjectandEnterData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateProjectandEnterData.Click
         CreateProject()
 
         If bProjectSaved Then

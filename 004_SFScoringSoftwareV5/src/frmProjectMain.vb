@@ -336,10 +336,7 @@ Public Class frmProjectMain
     ''' This method calculates the age-gender summary values for each survey data record.
     Private Sub CalculateAgeGenderInterpretationValues(ByVal dt As DataTable)
 
-        Dim sGender As String = String.Empty
         Dim iGender As Nullable(Of Benchmarks.Gender) = Nothing
-        Dim dtDOB As DateTime = Nothing
-        Dim iAge As Integer = -1
         Dim dPF As Double = 0
         Dim dRP As Double = 0
         Dim dBP As Double = 0
@@ -354,6 +351,9 @@ Public Class frmProjectMain
         ' The scores are zeroed for each row, and a score of 0 or DBNull is never interpreted. Its
         ' comparison cell stays DBNull, and the grid shows it with the missing-data mask.
         For Each oRow As DataRow In dt.Rows
+            Dim sGender As String = String.Empty
+            Dim dtDOB As DateTime = Nothing
+            Dim iAge As Integer = -1
             dPF = 0
             dRP = 0
             dGH = 0
@@ -428,10 +428,7 @@ Public Class frmProjectMain
     ''' This method calculates the condition benchmark summary values for each survey data record.
     Private Sub CalculateConditionBenchmarkValues(ByVal dt As DataTable)
 
-        Dim sGender As String = String.Empty
         Dim iGender As Nullable(Of Benchmarks.Gender) = Nothing
-        Dim dtDOB As DateTime = Nothing
-        Dim iAge As Integer = -1
         Dim dPF As Double = 0
         Dim dRP As Double = 0
         Dim dBP As Double = 0
@@ -446,7 +443,9 @@ Public Class frmProjectMain
 
 
         For Each oRow As DataRow In dt.Rows
-
+            Dim sGender As String = String.Empty
+            Dim dtDOB As DateTime = Nothing
+            Dim iAge As Integer = -1
 
             ' Every benchmark is evaluated for every row, so the lookup count is rows times
             ' benchmarks times scales.

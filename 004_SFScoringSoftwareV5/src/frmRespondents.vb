@@ -447,7 +447,7 @@ Public Class frmRespondents
         Me.Close()
     End Sub
 
-    Private Sub txtRespondentSearch_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub txtRespondentSearch_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtSearchLastName.KeyUp, txtSearchFirstName.KeyUp, txtSearchUserID.KeyUp, txtSearchSurveyRecordID.KeyUp, txtSearchDOB.KeyUp
         If e.KeyCode = Keys.Enter Then
             BuildRespondentGridSQL()
         End If

@@ -39,6 +39,7 @@ Module modProject
 
         'Check for ProjectBenchmarks table
         modDBAccess.OpenConnection(sDataSourceName)
+        If bAddTimepointColumn Then modDBAccess.ExecuteSQLReturnNothing(sbSQLDataStmt.ToString)
         drDataReader = modDBAccess.ExecuteSQLReturnDataReader("SELECT * FROM INFORMATION_SCHEMA.TABLES")
         Do While drDataReader.Read
             ' Option Compare Text makes this name comparison ignore case.
@@ -110,7 +111,7 @@ Module modProject
                     Case "dqestatus" : oCurrentProject.DQEStatusID = CType(modDBAccess.GetColumnData(drDR, iColumnNum), Integer)
                         ' Keeps the status text in step with the ID just read.
                         oCurrentProject.DQEStatus = GetDQEStatusName(oCurrentProject.DQEStatusID)
-                    Case "lastupdate" : oCurrentProject.LastUpdate = CType(modDBAccess.GetColumnData(drDR, iColumnNum), DateTime)
+                    Case "lastupdated" : If Not drDR.IsDBNull(iColumnNum) Then oCurrentProject.LastUpdate = CType(modDBAccess.GetColumnData(drDR, iColumnNum), DateTime)
                     Case "createdate" : oCurrentProject.CreateDate = CType(modDBAccess.GetColumnData(drDR, iColumnNum), DateTime)
                 End Select
             Next
