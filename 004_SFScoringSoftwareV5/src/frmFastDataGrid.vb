@@ -308,8 +308,9 @@ Public Class frmFastDataGrid
                 If i = -1 Then '-1 = success
                     UpdateProjectDQEStatus(0)
                     ' Item response values are cleared after a successful save so the next entry
-                    ' starts from empty items.
+                    ' starts from empty items, and a new Member starts the next respondent.
                     ClearItemResponseData()
+                    oCurrentMember = New Member
                     bDataSaved = True
                 End If
 
@@ -554,7 +555,6 @@ Public Class frmFastDataGrid
 
             If bDataSaved Then
                 'replace the saved row with a new empty row
-                oCurrentMember = New Member
                 DataGridView1.Rows.RemoveAt(0)
                 DataGridView1.Rows.Add()
                 Me.txtUserRecordID.Text = ""
