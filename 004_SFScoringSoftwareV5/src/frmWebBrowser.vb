@@ -171,6 +171,102 @@ Public Class frmWebBrowser
     End Sub
 
     ''' <summary>
+    ''' Writes the DQE/MDE pages of the current project, rescored just before, into its report
+    ''' folder under My Documents, or into that folder's Timepoint_ subfolder when a timepoint is
+    ''' given. Nothing means every timepoint; a record without a timepoint has the timepoint "".
+    ''' index.html gives the data quality message and links mde.html, which counts per scale the
+    ''' records with every item answered and a score (complete), with a score from fewer items
+    ''' (estimated) and without a score (missing), and summary.html, which gives each record's DQE
+    ''' status. A record passes, as ScoreSurvey rates it, when it has both summary scores.
+    ''' </summary>
+    Private Sub GenerateReports(ByVal timepoint As String)
+        Dim sReportFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & FOLDER_DELIMITER & COMPANY_NAME & FOLDER_DELIMITER & REPORT_DIR & FOLDER_DELIMITER & sReportTitle
+        Dim sHeader As String
+        Dim cmd As SqlServerCe.SqlCeCommand
+        Dim oDR As SqlServerCe.SqlCeDataReader
+        Dim colColumns As New List(Of String)
+        Dim sScaleColumns(oCurrentSurvey.Scales.Count - 1) As String
+        ' Per scale: complete, estimated, missing.
+        Dim iScaleCounts(oCurrentSurvey.Scales.Count - 1, 2) As Integer
+        Dim iRecordCount As Integer = 0
+        Dim bAllPassed As Boolean = True
+        Dim sbRows As New System.Text.StringBuilder
+        Dim sbScales As New System.Text.StringBuilder
+
+        If timepoint IsNot Nothing Then
+            sReportFolder &= FOLDER_DELIMITER & "Timepoint_" & ReplaceSpecialCharacters(timepoint, "_")
+        End If
+        IO.Directory.CreateDirectory(sReportFolder)
+        sHeader = "<html><head><title>Data Quality Evaluation Report</title></head><body><h1>Data Quality Evaluation Report</h1><p>Project: " & _
+                  Net.WebUtility.HtmlEncode(oCurrentProject.ProjectName) & "<br>Survey: " & Net.WebUtility.HtmlEncode(oCurrentProject.SurveyName) & "<br>Timepoint: " & _
+                  Net.WebUtility.HtmlEncode(If(timepoint Is Nothing, "All Timepoint Values", If(Trim(timepoint) = "", "No Timepoint Defined", timepoint))) & "</p>"
+
+        OpenConnection(oCurrentProject.ProjectPath)
+        cmd = NewCommand()
+        cmd.CommandText = "SELECT * FROM SurveyData"
+        If timepoint IsNot Nothing Then
+            cmd.CommandText &= " WHERE COALESCE(Timepoint, '') = @Timepoint"
+            cmd.Parameters.Add("@Timepoint", SqlDbType.NVarChar)
+            cmd.Parameters("@Timepoint").Value = timepoint
+        End If
+        cmd.CommandText &= " ORDER BY SurveyDate, RecordID"
+        oDR = cmd.ExecuteReader()
+        cmd.Dispose()
+        For i As Integer = 0 To oDR.FieldCount - 1
+            colColumns.Add(oDR.GetName(i).ToUpper)
+        Next
+        ' A scale is scored in its norm-based column, the pain impact scale in its sum score. A scale
+        ' with no score column (HT) is left out.
+        For i As Integer = 0 To oCurrentSurvey.Scales.Count - 1
+            Dim sColumn As String = If(oCurrentSurvey.Scales(i).ScaleName = "PI", "PAINIMPACTSUMSCORE", oCurrentSurvey.Scales(i).ScaleName & "_NBS")
+            If colColumns.Contains(sColumn.ToUpper) Then sScaleColumns(i) = sColumn
+        Next
+
+        While oDR.Read
+            iRecordCount += 1
+            For i As Integer = 0 To oCurrentSurvey.Scales.Count - 1
+                If sScaleColumns(i) Is Nothing Then Continue For
+                If IsDBNull(oDR(sScaleColumns(i))) Then
+                    iScaleCounts(i, 2) += 1
+                Else
+                    ' An item counts as answered as the scoring takes it: stored, and one of its
+                    ' responses.
+                    Dim bAllAnswered As Boolean = True
+                    For Each oItem As Item In oCurrentSurvey.Scales(i).Items
+                        If IsDBNull(oDR(oItem.ItemName)) OrElse Not oItem.ResponseIsInRange(oDR(oItem.ItemName)) Then bAllAnswered = False
+                    Next
+                    iScaleCounts(i, If(bAllAnswered, 0, 1)) += 1
+                End If
+            Next
+            Dim bPassed As Boolean = Not (IsDBNull(oDR(PCS)) Or IsDBNull(oDR(MCS)))
+            bAllPassed = bAllPassed And bPassed
+            sbRows.Append("<tr><td>" & Net.WebUtility.HtmlEncode(oDR("RecordID").ToString) & "</td><td>" & If(IsDBNull(oDR("SurveyDate")), "", CDate(oDR("SurveyDate")).ToShortDateString) & _
+                          "</td><td>" & Net.WebUtility.HtmlEncode(oDR("Timepoint").ToString) & "</td><td>" & GetDQEStatusName(If(bPassed, DQE_STATUS.PASSED, DQE_STATUS.FAILED)) & "</td></tr>")
+        End While
+        oDR.Close()
+        DQEProgressBar.Value = 50
+
+        If iRecordCount = 0 Then
+            IO.File.WriteAllText(sReportFolder & FOLDER_DELIMITER & REPORT_PLACEHOLDER_INDEX, sHeader & "<p>" & NO_REPORTS & "</p></body></html>")
+        Else
+            IO.File.WriteAllText(sReportFolder & FOLDER_DELIMITER & REPORT_PLACEHOLDER_INDEX, sHeader & "<p>" & If(bAllPassed, RALDAFEN.Common.DQE_SATISFACTORY_MSG, RALDAFEN.Common.DQE_FULL_WARNING_MSG) & _
+                                 "</p><p>Records: " & iRecordCount & "</p><ul><li><a href=""" & REPORT_PLACEHOLDER_MDE & """>Missing Data Estimation</a></li><li><a href=""" & _
+                                 REPORT_PLACEHOLDER_SUMMARY & """>Data Quality Summary</a></li></ul></body></html>")
+            For i As Integer = 0 To oCurrentSurvey.Scales.Count - 1
+                If sScaleColumns(i) IsNot Nothing Then
+                    sbScales.Append("<tr><td>" & Net.WebUtility.HtmlEncode(oCurrentSurvey.Scales(i).ScaleName) & "</td><td>" & Net.WebUtility.HtmlEncode(oCurrentSurvey.Scales(i).ScaleDescription) & _
+                                    "</td><td>" & iScaleCounts(i, 0) & "</td><td>" & iScaleCounts(i, 1) & "</td><td>" & iScaleCounts(i, 2) & "</td></tr>")
+                End If
+            Next
+            IO.File.WriteAllText(sReportFolder & FOLDER_DELIMITER & REPORT_PLACEHOLDER_MDE, sHeader & "<h2>Missing Data Estimation</h2><table border=""1""><tr><th>Scale</th><th>Description</th>" & _
+                                 "<th>Complete</th><th>Estimated</th><th>Missing</th></tr>" & sbScales.ToString & "</table><p><a href=""" & REPORT_PLACEHOLDER_INDEX & """>Back</a></p></body></html>")
+            IO.File.WriteAllText(sReportFolder & FOLDER_DELIMITER & REPORT_PLACEHOLDER_SUMMARY, sHeader & "<h2>Data Quality Summary</h2><table border=""1""><tr><th>RecordID</th><th>SurveyDate</th>" & _
+                                 "<th>Timepoint</th><th>DQE Status</th></tr>" & sbRows.ToString & "</table><p><a href=""" & REPORT_PLACEHOLDER_INDEX & """>Back</a></p></body></html>")
+        End If
+        DQEProgressBar.Value = 100
+    End Sub
+
+    ''' <summary>
     ''' Sets the inner HTML of the element with that id. An id missing from the page is skipped
     ''' without error.
     ''' </summary>
