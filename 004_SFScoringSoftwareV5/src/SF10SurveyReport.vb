@@ -352,6 +352,8 @@ Public Class SF10SurveyReport
                 With Me
                     ._CurrentSurveyDate = oSF10Survey.SurveyDate
                     ._SystemRecordID = oSF10Survey.SystemRecordID
+                    ._RecordID = oSF10Survey.RecordID
+                    ._Age = oSF10Survey.Age
                     ' ReportDate is the survey date, not the date the report is produced.
                     ._ReportDate = oSF10Survey.SurveyDate
                     ' Math.Round with no mode rounds halves to the nearest even number, so

@@ -536,6 +536,7 @@ Public Class SFMHSurveyReport
                 With Me
                     ._CurrentSurveyDate = oSurveyData.SurveyDate
                     ._SystemRecordID = oSurveyData.SystemRecordID
+                    ._RecordID = oSurveyData.RecordID
                     ._ReportDate = oSurveyData.SurveyDate
                     ' Math.Round uses banker's rounding, so 42.5 becomes 42 and 43.5 becomes 44.
                     ' All score thresholds below compare these rounded integers.

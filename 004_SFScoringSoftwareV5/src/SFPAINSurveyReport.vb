@@ -600,6 +600,7 @@ Public Class [SFPAINSurveyReport]
             If oCurrentSurvey.Loaded Then
                 _CurrentSurveyDate = oCurrentSurvey.SurveyDate
                 _SystemRecordID = oCurrentSurvey.SystemRecordID
+                _RecordID = oCurrentSurvey.RecordID
 
                 'ReportDate: normally would be the date last updated, but we're just using Survey Date until we have something else
                 _ReportDate = oCurrentSurvey.SurveyDate

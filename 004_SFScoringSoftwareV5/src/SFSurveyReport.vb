@@ -519,6 +519,7 @@ Public Class SFSurveyReport
                 With Me
                     ._CurrentSurveyDate = oSurveyData.SurveyDate
                     ._SystemRecordID = oSurveyData.SystemRecordID
+                    ._RecordID = oSurveyData.RecordID
                     ._ReportDate = oSurveyData.SurveyDate
                     ' Math.Round rounds halves to even by default. For example, 42.5 gives 42 and
                     ' 43.5 gives 44. This decides which side of the integer thresholds in the
