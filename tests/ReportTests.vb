@@ -1,0 +1,90 @@
+Imports System.IO
+
+Public Class ReportTests
+
+    ''' <summary>
+    ''' Saves one record of the open project as the data grid does after its checks: every item
+    ''' answered with its first response, except the items named as missing.
+    ''' </summary>
+    Private Sub SaveRecord(ByVal sRecordID As String, ByVal dSurveyDate As Date, ByVal sTimepoint As String, ByVal ParamArray sMissingItems() As String)
+        SaveRecord(New Member With {.SystemUserID = Guid.NewGuid(), .DOB = "", .Gender = ""}, sRecordID, dSurveyDate, sTimepoint, sMissingItems)
+    End Sub
+
+    Private Sub SaveRecord(ByVal oMember As Member, ByVal sRecordID As String, ByVal dSurveyDate As Date, ByVal sTimepoint As String, ByVal ParamArray sMissingItems() As String)
+        For Each oScale As Scale In oCurrentSurvey.Scales
+            For Each oItem As Item In oScale.Items
+                oItem.ResponseValue = If(sMissingItems.Contains(oItem.ItemName), -1, oItem.Responses(0).Value)
+            Next
+        Next
+        oCurrentSurvey.RecordID = sRecordID
+        oCurrentSurvey.SurveyDate = dSurveyDate
+        oCurrentSurvey.Timepoint = sTimepoint
+        oCurrentMember = oMember
+        OpenConnection(oCurrentProject.ProjectPath)
+        ScoreSurvey(False, True, False)
+        SaveMemberInfo()
+        Assert.Equal(-1, SaveSurveyData())
+        CloseConnection()
+    End Sub
+
+    Private Function ReadReportPage(ByVal sFolder As String, ByVal sPage As String) As String
+        Return File.ReadAllText(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\DraleTra Incorporated\Health Outcomes Scoring Software 5.0\DQE Test\" & sFolder & sPage)
+    End Function
+
+    <Fact>
+    Public Sub DQEReportCountsScalesAndRatesRecordsPerTimepoint()
+        If RanInProgramProcess() Then Return
+        StartProgram()
+        CreateProject("DQE Test", Surveys.SurveyID.SF36v2, False)
+        ' Missing data estimation of one item per scale, as a licence with MDE allows.
+        oCurrentProject.ScoringMethodID = 1
+        SaveRecord("R1", #1/10/2024#, "T1")
+        SaveRecord("R2", #2/10/2024#, "T2")
+        SaveRecord("R3", #3/10/2024#, "T2", "RP02")
+        ' Two scales unscored leave the summary scores unestimated.
+        SaveRecord("R4", #4/10/2024#, Nothing, "BP01", "BP02", "SF01", "SF02")
+
+        GenerateMDEDQEReport()
+        Application.DoEvents()
+
+        Assert.Equal(DQE_STATUS.FAILED, CType(oCurrentProject.DQEStatusID, DQE_STATUS))
+        Assert.Contains(RALDAFEN.Common.DQE_FULL_WARNING_MSG, ReadReportPage("", "index.html"))
+        Dim sMDE As String = ReadReportPage("", "mde.html")
+        Assert.Contains("<tr><td>RP</td><td>Role Physical</td><td>3</td><td>1</td><td>0</td></tr>", sMDE)
+        Assert.Contains("<tr><td>BP</td><td>Bodily Pain</td><td>3</td><td>0</td><td>1</td></tr>", sMDE)
+        Assert.DoesNotContain("<td>HT</td>", sMDE)
+        Dim sSummary As String = ReadReportPage("", "summary.html")
+        Assert.Contains("<tr><td>R3</td><td>" & #3/10/2024#.ToShortDateString & "</td><td>T2</td><td>Passed</td></tr>", sSummary)
+        Assert.Contains("<tr><td>R4</td><td>" & #4/10/2024#.ToShortDateString & "</td><td></td><td>Poor</td></tr>", sSummary)
+
+        ' The timepoints are "", T1 and T2 after the all-timepoints entry.
+        Dim fWebBrowser As frmWebBrowser = SFScoringSoftwareV5.My.MyProject.Forms.frmWebBrowser
+        fWebBrowser.cboTimepoint.SelectedIndex = 3
+        Assert.Contains(RALDAFEN.Common.DQE_SATISFACTORY_MSG, ReadReportPage("Timepoint_T2\", "index.html"))
+        Assert.Contains("<tr><td>RP</td><td>Role Physical</td><td>1</td><td>1</td><td>0</td></tr>", ReadReportPage("Timepoint_T2\", "mde.html"))
+        Assert.DoesNotContain("<td>R1</td>", ReadReportPage("Timepoint_T2\", "summary.html"))
+
+        ' A record saved without a timepoint is found by the "No Timepoint Defined" entry.
+        fWebBrowser.cboTimepoint.SelectedIndex = 1
+        Assert.Contains("<tr><td>BP</td><td>Bodily Pain</td><td>0</td><td>0</td><td>1</td></tr>", ReadReportPage("Timepoint_\", "mde.html"))
+    End Sub
+
+    <Fact>
+    Public Sub SFReportModelReadsAStoredSF36v2Record()
+        If RanInProgramProcess() Then Return
+        StartProgram()
+        CreateProject("Model Test", Surveys.SurveyID.SF36v2)
+        SaveRecord(New Member With {.SystemUserID = Guid.NewGuid(), .DOB = "3/4/1970", .Gender = "M", .FirstName = "Ann", .LastName = "Lee", .UserID = "U1"}, "R1", #1/10/2024#, "")
+
+        Dim oReport As New SFSurveyReport
+        oReport.LoadReport(oCurrentProject.ProjectID.ToString, oCurrentSurvey.SystemRecordID.ToString, oCurrentProject.ProjectPath, "respondent")
+
+        Assert.True(oReport.Loaded, oReport.LoadErrorMessage)
+        Assert.Equal(41, oReport.CurrentPhysicalHealthSummary)
+        Assert.Equal(31, oReport.CurrentMentalHealthSummary)
+        Assert.Equal("R1", oReport.RecordID)
+        Assert.Equal("53", oReport.Age)
+        Assert.Equal("Your physical health score is below average, taking into account the margin of error.", oReport.PhysicalHealthChartSummaryText)
+    End Sub
+
+End Class
