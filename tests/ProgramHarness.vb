@@ -39,23 +39,28 @@ Public Module ProgramHarness
 
     ''' <summary>
     ''' Presses the accept button of the next modal dialog the program shows within 20 seconds, as
-    ''' a user answering it unchanged.
+    ''' a user answering it unchanged; with a count, of that many dialogs one after another (a save
+    ''' dialog and the message that follows it). Returns the timer, which the caller may stop.
     ''' </summary>
-    Public Sub AcceptNextDialog()
+    Public Function AcceptNextDialog(Optional ByVal iDialogs As Integer = 1) As Timer
         Dim oTimer As New Timer With {.Interval = 300}
         Dim dtUntil As Date = Now.AddSeconds(20)
+        Dim fLast As Form = Nothing
         AddHandler oTimer.Tick, Sub()
                                     If Now > dtUntil Then oTimer.Stop()
                                     For Each f As Form In Application.OpenForms
-                                        If f.Modal AndAlso f.AcceptButton IsNot Nothing Then
-                                            oTimer.Stop()
+                                        If f.Modal AndAlso f.AcceptButton IsNot Nothing AndAlso f IsNot fLast Then
+                                            fLast = f
+                                            iDialogs -= 1
+                                            If iDialogs = 0 Then oTimer.Stop()
                                             f.AcceptButton.PerformClick()
                                             Exit For
                                         End If
                                     Next
                                 End Sub
         oTimer.Start()
-    End Sub
+        Return oTimer
+    End Function
 
     ''' <summary>
     ''' Enters one record in the project's data grid, as Add Record opens it once the credit check
@@ -86,8 +91,9 @@ Public Module ProgramHarness
         End With
         oCurrentSurvey.SurveyDate = Now
         oCurrentSurvey.InputMethod = "grid"
-        AcceptNextDialog()
+        Dim oPrompt As Timer = AcceptNextDialog()
         tGrid.GetMethod("ProcessSurveyForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fGrid, Nothing)
+        oPrompt.Stop()
         EnterRecord = CBool(tGrid.GetField("bDataSaved", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fGrid))
         fGrid.Close()
     End Function

@@ -351,9 +351,12 @@ Public Class frmProjectMain
         Dim dPCS As Double = 0
         Dim dMCS As Double = 0
 
-        ' The scores are zeroed for each row, and a score of 0 or DBNull is never interpreted. Its
-        ' comparison cell stays DBNull, and the grid shows it with the missing-data mask.
+        ' The scores, gender and age are reset for each row, and a score of 0 or DBNull is never
+        ' interpreted. Its comparison cell stays DBNull, and the grid shows it with the missing-data mask.
         For Each oRow As DataRow In dt.Rows
+            sGender = String.Empty
+            dtDOB = Nothing
+            iAge = -1
             dPF = 0
             dRP = 0
             dGH = 0
@@ -451,6 +454,9 @@ Public Class frmProjectMain
             ' Every benchmark is evaluated for every row, so the lookup count is rows times
             ' benchmarks times scales.
             For Each oBenchmark In oCurrentProject.ProjectBenchmarks
+                sGender = String.Empty
+                dtDOB = Nothing
+                iAge = -1
                 dPF = 0
                 dRP = 0
                 dGH = 0
