@@ -348,8 +348,8 @@ Public Class frmProjectMain
         Dim dPCS As Double = 0
         Dim dMCS As Double = 0
 
-        ' The scores are zeroed for each row, and a score of 0 or DBNull is never interpreted. Its
-        ' comparison cell stays DBNull, and the grid shows it with the missing-data mask.
+        ' The scores, gender and age are reset for each row, and a score of 0 or DBNull is never
+        ' interpreted. Its comparison cell stays DBNull, and the grid shows it with the missing-data mask.
         For Each oRow As DataRow In dt.Rows
             Dim sGender As String = String.Empty
             Dim dtDOB As DateTime = Nothing
