@@ -10,36 +10,6 @@ Public Class NBSCalculatorTests
     Private Shared ReadOnly Scales As String() = {"PF", "RP", "BP", "GH", "VT", "SF", "RE", "MH"}
 
     ''' <summary>
-    ''' Answers the program's next modal dialogs in turn: a file dialog gets the file name typed in,
-    ''' an answer of Nothing accepts the dialog (a message box) as it is.
-    ''' </summary>
-    Private Sub AnswerDialogs(ByVal ParamArray sAnswers() As String)
-        Dim colAnswered As New List(Of Form)
-        Dim oTimer As New Timer With {.Interval = 300}
-        AddHandler oTimer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms
-                                        If f.Visible AndAlso f.Modal AndAlso f.AcceptButton IsNot Nothing AndAlso Not colAnswered.Contains(f) Then
-                                            If sAnswers(colAnswered.Count) IsNot Nothing Then FileNameBox(f).Text = sAnswers(colAnswered.Count)
-                                            colAnswered.Add(f)
-                                            If colAnswered.Count = sAnswers.Length Then oTimer.Stop()
-                                            f.AcceptButton.PerformClick()
-                                            Exit For
-                                        End If
-                                    Next
-                                End Sub
-        oTimer.Start()
-    End Sub
-
-    Private Function FileNameBox(ByVal oParent As Control) As ComboBox
-        For Each c As Control In oParent.Controls
-            If TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then Return CType(c, ComboBox)
-            FileNameBox = FileNameBox(c)
-            If FileNameBox IsNot Nothing Then Exit Function
-        Next
-        Return Nothing
-    End Function
-
-    ''' <summary>
     ''' Opens the calculator from the menu, picks the survey (0 SF-36, 1 SF-36v2) and scoring method,
     ''' and browses the file written with the given lines, accepting the messages Browse shows.
     ''' </summary>

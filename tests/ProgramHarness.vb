@@ -43,16 +43,25 @@ Public Module ProgramHarness
     ''' dialog and the message that follows it). Returns the timer, which the caller may stop.
     ''' </summary>
     Public Function AcceptNextDialog(Optional ByVal iDialogs As Integer = 1) As Timer
+        Return AnswerDialogs(New String(iDialogs - 1) {})
+    End Function
+
+    ''' <summary>
+    ''' Answers the program's next modal dialogs in turn within 20 seconds: a file dialog gets its
+    ''' answer typed in as the file name, an answer of Nothing accepts the dialog as it is.
+    ''' Returns the timer, which the caller may stop.
+    ''' </summary>
+    Public Function AnswerDialogs(ByVal ParamArray sAnswers() As String) As Timer
+        Dim colAnswered As New List(Of Form)
         Dim oTimer As New Timer With {.Interval = 300}
         Dim dtUntil As Date = Now.AddSeconds(20)
-        Dim fLast As Form = Nothing
         AddHandler oTimer.Tick, Sub()
                                     If Now > dtUntil Then oTimer.Stop()
                                     For Each f As Form In Application.OpenForms
-                                        If f.Modal AndAlso f.AcceptButton IsNot Nothing AndAlso f IsNot fLast Then
-                                            fLast = f
-                                            iDialogs -= 1
-                                            If iDialogs = 0 Then oTimer.Stop()
+                                        If f.Visible AndAlso f.Modal AndAlso f.AcceptButton IsNot Nothing AndAlso Not colAnswered.Contains(f) Then
+                                            If sAnswers(colAnswered.Count) IsNot Nothing Then FileNameBox(f).Text = sAnswers(colAnswered.Count)
+                                            colAnswered.Add(f)
+                                            If colAnswered.Count = sAnswers.Length Then oTimer.Stop()
                                             f.AcceptButton.PerformClick()
                                             Exit For
                                         End If
@@ -60,6 +69,18 @@ Public Module ProgramHarness
                                 End Sub
         oTimer.Start()
         Return oTimer
+    End Function
+
+    ''' <summary>
+    ''' The file name box of a file dialog: its editable drop-down.
+    ''' </summary>
+    Private Function FileNameBox(ByVal oParent As Control) As ComboBox
+        For Each c As Control In oParent.Controls
+            If TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then Return CType(c, ComboBox)
+            FileNameBox = FileNameBox(c)
+            If FileNameBox IsNot Nothing Then Exit Function
+        Next
+        Return Nothing
     End Function
 
     ''' <summary>
