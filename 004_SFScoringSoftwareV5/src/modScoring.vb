@@ -100,6 +100,7 @@ Module modScoring
             Dim oDBGeneral As New DBGeneral
             Dim dtRecords As DataTable
             Dim bSatisfactoryDataQuality As Boolean = True
+            Dim colScoreColumns As List(Of String) = GetScoreColumns()
 
             dtRecords = oDBGeneral.getDBRecords("SELECT SurveyData.*, Member.DateOfBirth, Member.Gender FROM SurveyData LEFT OUTER JOIN Member ON SurveyData.SystemUserID = Member.SystemUserID", oCurrentProject.ProjectPath)
             OpenConnection(oCurrentProject.ProjectPath)
@@ -119,7 +120,7 @@ Module modScoring
 
                 Dim cmdUpdate As SqlCeCommand = NewCommand()
                 Dim sbUpdate As New StringBuilder
-                For Each sColumn As String In GetScoreColumns()
+                For Each sColumn As String In colScoreColumns
                     If sbUpdate.Length > 0 Then sbUpdate.Append(", ")
                     sbUpdate.Append(sColumn & " = @" & sColumn)
                     cmdUpdate.Parameters.Add("@" & sColumn, SqlDbType.Float)
@@ -145,8 +146,9 @@ Module modScoring
         Dim cmdInsert As SqlCeCommand
         Dim sColumns As String = "SystemRecordID, SystemUserID, RecordID, Age, SurveyDate, Timepoint, StartDateTime, EndDateTime, InputMethod"
         Dim iAge As Integer = GetRespondentAge()
+        Dim colScoreColumns As List(Of String) = GetScoreColumns()
         Try
-            For Each sColumn As String In GetScoreColumns()
+            For Each sColumn As String In colScoreColumns
                 sColumns &= ", " & sColumn
             Next
             ' The SF-10 is a children's survey and keeps the child's age in its own column as well.
@@ -175,7 +177,7 @@ Module modScoring
             cmdInsert.Parameters("@StartDateTime").Value = IIf(oCurrentSurvey.StartDateTime = Date.MinValue, DBNull.Value, oCurrentSurvey.StartDateTime)
             cmdInsert.Parameters("@EndDateTime").Value = IIf(oCurrentSurvey.EndDateTime = Date.MinValue, DBNull.Value, oCurrentSurvey.EndDateTime)
             cmdInsert.Parameters("@InputMethod").Value = IIf(oCurrentSurvey.InputMethod Is Nothing, String.Empty, oCurrentSurvey.InputMethod)
-            For Each sColumn As String In GetScoreColumns()
+            For Each sColumn As String In colScoreColumns
                 cmdInsert.Parameters.Add("@" & sColumn, SqlDbType.Float)
                 cmdInsert.Parameters("@" & sColumn).Value = IIf(dicResults.Exists(sColumn), dicResults(sColumn), DBNull.Value)
             Next
