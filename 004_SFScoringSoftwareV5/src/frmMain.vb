@@ -214,6 +214,7 @@ Public Class frmMain
                 ' The file skips the Recycle Bin, and if the user cancels the error dialog,
                 ' nothing is thrown.
                 My.Computer.FileSystem.DeleteFile(sPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
+                RemoveProjectFromXML(sPath)
                 tsStatusLabel.Text = "Deleted Project:" & sPath
                 LoadRecentProjectsTreeview()
             End If

@@ -663,7 +663,7 @@ Public Class frmNewProject
 
             ' Passes the stored create date rather than Now, so the recent list keeps the
             ' project's creation time.
-            UpdateRecentProjectXML(oCurrentProject.ProjectName, oCurrentProject.ProjectPath, oCurrentProject.SurveyName, oCurrentProject.CreateDate)
+            UpdateRecentProjectXML(txtProjectName.Text, oCurrentProject.ProjectPath, oCurrentProject.SurveyName, oCurrentProject.CreateDate)
 
             'Save the condition benchmarks
             UpdateConditionBenchmarks()

@@ -656,8 +656,8 @@ Public Class frmProjectMain
                         If iRows <= 0 Then
                             MsgBox("One or more rows could not be deleted. Please retry your operation again", MsgBoxStyle.Exclamation, "Delete Survey Data")
                         Else
-                            For Each oRow In DataGridView1.SelectedRows
-                                DataGridView1.Rows.RemoveAt(oRow.Index)
+                            For Each oItem As Object In DataGridView1.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) r.DataBoundItem).ToList()
+                                bindingSource1.Remove(oItem)
                             Next
                             ' AllowUserToAddRows is False, so RowCount equals the record count
                             ' with no placeholder row.

@@ -148,10 +148,10 @@ Public Class frmRespondents
                 ' If no row has this SystemUserID, the record is treated as new and inserted.
                 ' Otherwise it is updated. Single quotes are doubled so the value stays inside the
                 ' SQL literal.
-                dtExists = MemberTable.SelectWhereDataTable("Member.SystemUserID='" + Replace(Me.SystemUserIDTextBox.Text.Trim, "'", "''") + "'")
+                dtExists = MemberTable.SelectWhereDataTable("Member.SystemUserID='" + Replace(MemberRecord.SystemUserID.ToString, "'", "''") + "'")
                 ' This duplicate UserID check runs before both insert and update. When it reports
                 ' a match, nothing is written.
-                If modProject.IsExistingMember(Me.UserIDTextBox.Text, Me.SystemUserIDTextBox.Text.Trim) Then
+                If modProject.IsExistingMember(Me.UserIDTextBox.Text, MemberRecord.SystemUserID.ToString) Then
                     MsgBox("A Respondent already exists with the specified UserID. Please enter  a unique value.")
                 Else
 
