@@ -138,6 +138,30 @@ Public Class ScoringTests
         Assert.Equal(7, oRow("SLEEP2"))
     End Sub
 
+    <Fact>
+    Public Sub MOSSleepInAnAcuteProjectGetsTheAcuteNorms()
+        If RanInProgramProcess() Then Return
+        StartProgram()
+        CreateProject("MOS acute", Surveys.SurveyID.MOSSleep12Revised2010, False)
+        oCurrentProject.RecallPeriodID = 1
+        ' The answers that score 37.78 under the standard recall.
+        Assert.True(EnterRecord(Answers("SLEEP1,SLEEP2,SLEEP3,SLEEP4,SLEEP5,SLEEP6,SLEEP7,SLEEP8,SLEEP9,SLEEP10,SLEEP11,SLEEP12", "2,7,1,2,3,1,2,2,2,3,2,2")))
+
+        Assert.Equal(38.58, Score(ReadSurveyData().Rows(0), "SLP_I6_NBS"))
+    End Sub
+
+    ''' <summary>The MDE choice is locked by an empty licence, so it is set on the project behind the gate.</summary>
+    <Fact>
+    Public Sub MOSSleepWithEstimationScoresARecordMissingAnItem()
+        If RanInProgramProcess() Then Return
+        StartProgram()
+        CreateProject("MOS estimation", Surveys.SurveyID.MOSSleep12Revised2010, False)
+        oCurrentProject.ScoringMethodID = 2
+        Assert.True(EnterRecord(Answers("SLEEP1,SLEEP2,SLEEP3,SLEEP4,SLEEP5,SLEEP6,SLEEP7,SLEEP8,SLEEP9,SLEEP10,SLEEP11,SLEEP12", "2,7,1,,3,1,2,2,2,3,2,2")))
+
+        Assert.Equal(34.81, Score(ReadSurveyData().Rows(0), "SLP_I6_NBS"))
+    End Sub
+
     ''' <summary>
     ''' PF10 left blank: without estimation PF and the summaries are missing; rule 1 estimates PF
     ''' from the other items; rule 2 scores PF from the half of its items that were answered.

@@ -268,12 +268,16 @@ Module modScoring
             Case "MOSSleep6", "MOSSleep6Revised2010"
                 Dim oMOSSleep As Object = IIf(oCurrentSurvey.ScoringModule = "MOSSleep6", New RALDAFEN.MOSSleep6, New RALDAFEN.MOSSleep6Revised2010)
                 oMOSSleep.SetResponses(dicResponses("SLEEP4"), dicResponses("SLEEP5"), dicResponses("SLEEP7"), dicResponses("SLEEP8"), dicResponses("SLEEP9"), dicResponses("SLEEP12"))
+                oMOSSleep.recall_period = oCurrentProject.RecallPeriodID
+                oMOSSleep.estim_rule = oCurrentProject.ScoringMethodID
                 oMOSSleep.ScoreItems()
                 oResults("SLP_I6_NBS") = oMOSSleep.SLP_I6_NBS
             Case "MOSSleep12", "MOSSleep12Revised2010"
                 Dim oMOSSleep As Object = IIf(oCurrentSurvey.ScoringModule = "MOSSleep12", New RALDAFEN.MOSSleep12, New RALDAFEN.MOSSleep12Revised2010)
                 oMOSSleep.SetResponses(dicResponses("SLEEP1"), dicResponses("SLEEP2"), dicResponses("SLEEP3"), dicResponses("SLEEP4"), dicResponses("SLEEP5"), dicResponses("SLEEP6"), _
                                        dicResponses("SLEEP7"), dicResponses("SLEEP8"), dicResponses("SLEEP9"), dicResponses("SLEEP10"), dicResponses("SLEEP11"), dicResponses("SLEEP12"))
+                oMOSSleep.recall_period = oCurrentProject.RecallPeriodID
+                oMOSSleep.estim_rule = oCurrentProject.ScoringMethodID
                 oMOSSleep.ScoreItems()
                 ' Each score the survey type stores is read from the property of its name.
                 For Each sColumn As String In colScoreColumns
