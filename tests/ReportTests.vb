@@ -87,4 +87,41 @@ Public Class ReportTests
         Assert.Equal("Your physical health score is below average, taking into account the margin of error.", oReport.PhysicalHealthChartSummaryText)
     End Sub
 
+    <Fact>
+    Public Sub SFReportComparesSummaryScoresWithTheChosenBenchmark()
+        If RanInProgramProcess() Then Return
+        StartProgram()
+        CreateProject("Benchmark Test", Surveys.SurveyID.SF36v2)
+        SaveRecord(New Member With {.SystemUserID = Guid.NewGuid(), .DOB = "3/4/1970", .Gender = "M", .UserID = "U1"}, "R1", #1/10/2024#, "")
+
+        Dim oReport As New SFSurveyReport
+        oReport.LoadReport(oCurrentProject.ProjectID.ToString, oCurrentSurvey.SystemRecordID.ToString, oCurrentProject.ProjectPath, "respondent", "Arthritis")
+
+        ' PCS 41 and MCS 31 against the benchmark means of 50.
+        Assert.Equal("Your physical health score is below average for arthritis patients, taking into account the margin of error.", oReport.PhysicalHealthChartSummaryText)
+        Assert.Equal("Your mental health score is far below average for arthritis patients, taking into account the margin of error.", oReport.MentalHealthChartSummaryText)
+    End Sub
+
+    <Fact>
+    Public Sub SFReportOfALaterSurveyKeepsThatSurveyAndTakesTheEarlierAsPrevious()
+        If RanInProgramProcess() Then Return
+        StartProgram()
+        CreateProject("Sessions Test", Surveys.SurveyID.SF36v2)
+        Dim oMember As New Member With {.SystemUserID = Guid.NewGuid(), .DOB = "3/4/1970", .Gender = "M", .UserID = "U1"}
+        ' Missing data estimation of one item per scale, as a licence with MDE allows.
+        oCurrentProject.ScoringMethodID = 1
+        SaveRecord(oMember, "R1", #1/10/2024#, "", "RP01", "VT01")
+        SaveRecord(oMember, "R2", #2/10/2024#, "")
+
+        Dim oReport As New SFSurveyReport
+        oReport.LoadReport(oCurrentProject.ProjectID.ToString, oCurrentSurvey.SystemRecordID.ToString, oCurrentProject.ProjectPath, "respondent")
+
+        Assert.Equal("R2", oReport.SurveyData.RecordID)
+        Assert.Equal(40.73, Math.Round(oReport.SurveyData.PCS, 2))
+        Assert.Equal(31.35, Math.Round(oReport.SurveyData.MCS, 2))
+        Assert.Equal(#1/10/2024#, oReport.PreviousSurveyDate.Date)
+        Assert.Equal(41, oReport.PreviousPhysicalHealthSummary)
+        Assert.Equal(29, oReport.PreviousMentalHealthSummary)
+    End Sub
+
 End Class

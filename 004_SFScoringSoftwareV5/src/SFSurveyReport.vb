@@ -747,11 +747,9 @@ Public Class SFSurveyReport
                     ' is taken as the previous survey, so this depends on the order in which
                     ' MemberSessionsData returns its rows. Only that one following row is tried.
                     ' If its PCS or MCS is unknown, no older row is tried unless the current ID
-                    ' appears again.
+                    ' appears again. The survey the report is built from is put back afterwards.
+                    Dim oReportSurveyData As SurveyData = oSurveyData
                     For iPreviousSurveyRowIndex = 1 To oMemberSessionsData.Count
-                        ' This reassigns oSurveyData. After the loop, the SurveyData property
-                        ' returns the last session row assigned here, not the survey the report
-                        ' was built from.
                         oSurveyData = oMemberSessionsData.Item(iPreviousSurveyRowIndex)
                         'If the starting index is less than the number of rows
                         If oSurveyData.SystemRecordID = SystemRecordID And iPreviousSurveyRowIndex < oMemberSessionsData.Count Then
@@ -780,6 +778,7 @@ Public Class SFSurveyReport
                         _SummaryScoresProgressBullet1 = getProgressSummaryScoresBullet(Me.PhysicalHealthSummaryProgressChangeText, Me.MentalHealthSummaryProgressChangeText, 1)
                         _SummaryScoresProgressBullet2 = getProgressSummaryScoresBullet(Me.PhysicalHealthSummaryProgressChangeText, Me.MentalHealthSummaryProgressChangeText, 2)
                     End If
+                    oSurveyData = oReportSurveyData
                 End If
                 ' This is reached even when bullet, norm or expenditure loading recorded an error.
                 ' Loaded and LoadErrorEncountered can therefore both be True. Only the early Exit
@@ -1358,9 +1357,8 @@ Public Class SFSurveyReport
             End If
 
             oBenchmarkID = colItemBenchmarks.GetConditionBenchmarkID(_BenchmarkType) 'BenchmarkType is like "Heart Disease" - From SF LookUp.xml
-            ' CStr on an enum gives its number ("1" for PCS, "2" for MCS), not its name. An
-            ' unknown age is passed as -1.
-            sBenchmarkInterpretation = colItemBenchmarks.GetConditionBenchmarkInterpretation(oBenchmarkID, ScaleScore, CStr(ScaleType), oSFGender, IIf(_Age = Integer.MinValue, -1, _Age))
+            ' An unknown age is passed as -1.
+            sBenchmarkInterpretation = colItemBenchmarks.GetConditionBenchmarkInterpretation(oBenchmarkID, ScaleScore, ScaleType.ToString, oSFGender, IIf(_Age = Integer.MinValue, -1, _Age))
             getSummaryScoreChartSummary = psReportType & " " & sBenchmarkInterpretation.ToLower & " average for " & _BenchmarkType.ToLower & " patients, taking into account the margin of error."
         Else
             getSummaryScoreChartSummary = psReportType & " " & getSummaryScaleScoreChartDescriptionText(ScaleScore) & " taking into account the margin of error."
