@@ -8,6 +8,7 @@ Public Class ScoringTests
     ''' <summary>The healthiest answer to every SF-36 item.</summary>
     Friend Const SF36_BEST As String = "1,3,3,3,3,3,3,3,3,3,3,5,5,5,5,1,1,1,5,1,5,1,1,1,5,5,1,5,5,5,5,5,5,1,5,1"
     Private Const SF12_ITEMS As String = "PF02,PF04,RP02,RP03,BP02,GH01,VT02,SF02,RE02,RE03,MH03,MH04"
+    Private Const MOS12_ITEMS As String = "SLEEP1,SLEEP2,SLEEP3,SLEEP4,SLEEP5,SLEEP6,SLEEP7,SLEEP8,SLEEP9,SLEEP10,SLEEP11,SLEEP12"
 
     Friend Shared Function Answers(ByVal sItems As String, ByVal sValues As String) As Dictionary(Of String, String)
         Dim colAnswers As New Dictionary(Of String, String)
@@ -128,7 +129,7 @@ Public Class ScoringTests
         If RanInProgramProcess() Then Return
         StartProgram()
         CreateProject("MOS scoring", Surveys.SurveyID.MOSSleep12Revised2010, False)
-        Assert.True(EnterRecord(Answers("SLEEP1,SLEEP2,SLEEP3,SLEEP4,SLEEP5,SLEEP6,SLEEP7,SLEEP8,SLEEP9,SLEEP10,SLEEP11,SLEEP12", "2,7,1,2,3,1,2,2,2,3,2,2")))
+        Assert.True(EnterRecord(Answers(MOS12_ITEMS, "2,7,1,2,3,1,2,2,2,3,2,2")))
 
         Dim oRow As DataRow = ReadSurveyData().Rows(0)
         Assert.Equal(37.78, Score(oRow, "SLP_I6_NBS"))
@@ -145,7 +146,7 @@ Public Class ScoringTests
         CreateProject("MOS acute", Surveys.SurveyID.MOSSleep12Revised2010, False)
         oCurrentProject.RecallPeriodID = 1
         ' The answers that score 37.78 under the standard recall.
-        Assert.True(EnterRecord(Answers("SLEEP1,SLEEP2,SLEEP3,SLEEP4,SLEEP5,SLEEP6,SLEEP7,SLEEP8,SLEEP9,SLEEP10,SLEEP11,SLEEP12", "2,7,1,2,3,1,2,2,2,3,2,2")))
+        Assert.True(EnterRecord(Answers(MOS12_ITEMS, "2,7,1,2,3,1,2,2,2,3,2,2")))
 
         Assert.Equal(38.58, Score(ReadSurveyData().Rows(0), "SLP_I6_NBS"))
     End Sub
@@ -157,7 +158,7 @@ Public Class ScoringTests
         StartProgram()
         CreateProject("MOS estimation", Surveys.SurveyID.MOSSleep12Revised2010, False)
         oCurrentProject.ScoringMethodID = 2
-        Assert.True(EnterRecord(Answers("SLEEP1,SLEEP2,SLEEP3,SLEEP4,SLEEP5,SLEEP6,SLEEP7,SLEEP8,SLEEP9,SLEEP10,SLEEP11,SLEEP12", "2,7,1,,3,1,2,2,2,3,2,2")))
+        Assert.True(EnterRecord(Answers(MOS12_ITEMS, "2,7,1,,3,1,2,2,2,3,2,2")))
 
         Assert.Equal(34.81, Score(ReadSurveyData().Rows(0), "SLP_I6_NBS"))
     End Sub
