@@ -307,7 +307,7 @@ Public Class ACTSurveyReport
                     ' ColData entry still has the form "score,date".
                     prvActScore = "-1"
                     If Not oSurveyData.ACTScore = Double.MinValue Then
-                        prvActScore = oSurveyData.ACTScore.ToString
+                        prvActScore = oSurveyData.ACTScore.ToString(System.Globalization.CultureInfo.InvariantCulture)
                     End If
 
                     If Not Me._ColData = "" Then
@@ -329,7 +329,7 @@ Public Class ACTSurveyReport
         Else
             _LoadErrorEncountered = True
 
-            _LoadErrorMessage = CStr(IIf(oSurveyData.LoadErrorEncountered, oSurveyData.LoadErrorMessage, "ERR: SystemRecordID '" & SystemRecordID & "' NOT FOUND."))
+            _LoadErrorMessage = CStr(IIf(oProject.LoadErrorEncountered, oProject.LoadErrorMessage, "ERR: Project ID '" & ProjectID & "' NOT FOUND."))
 
         End If
 
@@ -444,8 +444,16 @@ Public Class MemberSessionsData
     End Sub
 
     Friend Overloads Sub Remove(ByVal Key As Integer)
-        List.RemoveAt(CInt(oRecordIDColIndex.Item(Key)))
+        Dim iIndex As Integer = CInt(oRecordIDColIndex.Item(Key))
+        List.RemoveAt(iIndex)
         oRecordIDColIndex.Remove(Key)
+        Dim aKeys(oRecordIDColIndex.Count - 1) As Object
+        oRecordIDColIndex.Keys.CopyTo(aKeys, 0)
+        For Each oKey As Object In aKeys
+            If CInt(oRecordIDColIndex.Item(oKey)) > iIndex Then
+                oRecordIDColIndex.Item(oKey) = CInt(oRecordIDColIndex.Item(oKey)) - 1
+            End If
+        Next
     End Sub
 
     Friend Function KeyExists(ByVal Key As Integer) As Boolean
