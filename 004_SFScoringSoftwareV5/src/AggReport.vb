@@ -558,7 +558,7 @@ Public Class AggregateReport
 
         If _Timepoint Is Nothing Then
             sTimepointText = "All Timepoints"
-        ElseIf Trim(modMain.oAggReport.Timepoint) = "" Then
+        ElseIf Trim(_Timepoint) = "" Then
             sTimepointText = "No Timepoint Defined"
         Else
             sTimepointText = _Timepoint
