@@ -103,6 +103,13 @@ Friend Class DBGeneral
             _SQLStatus = DBGeneral.Status.Failure
             _SQLErrors = exSQLCE.Errors
 
+        Finally
+
+            'Release the database objects...
+            oSQLDataAdapter.Dispose()
+            oSQLCommand.Dispose()
+            oSQLConnection.Dispose()
+
         End Try
 
         'Return the recordset...
