@@ -584,7 +584,7 @@ Public Class MOSSleepRevised2010SurveyReport
 
                         ' go through and gather up items that are below a given value
                         If (_CurrentSleepDisturbanceScore < 45) And Not (_CurrentSleepDisturbanceScore = -1) Then
-                            sInterpHeader = sInterpHeader + "<li>getting enough sleep to feel rested upon waking in the morning</li><br/>"
+                            sInterpHeader = sInterpHeader + "<li>awakening during your sleep time and having trouble falling asleep again</li><br/>"
                         End If
                         If (_CurrentSnoringScore < 45) And Not (_CurrentSnoringScore = -1) Then
                             sInterpHeader = sInterpHeader + "<li>snoring during sleep</li><br/>"
@@ -593,7 +593,7 @@ Public Class MOSSleepRevised2010SurveyReport
                             sInterpHeader = sInterpHeader + "<li>awakening with shortness of breath or with a headache</li><br/>"
                         End If
                         If (_CurrentSleepAdequacyScore < 45) And Not (_CurrentSleepAdequacyScore = -1) Then
-                            sInterpHeader = sInterpHeader + "<li>awakening during your sleep time and having trouble falling asleep again</li><br/>"
+                            sInterpHeader = sInterpHeader + "<li>getting enough sleep to feel rested upon waking in the morning</li><br/>"
                         End If
                         If (_CurrentSleepSomnolenceScore < 45) And Not (_CurrentSleepSomnolenceScore = -1) Then
                             sInterpHeader = sInterpHeader + "<li>having trouble staying awake during the day</li><br/>"
