@@ -274,7 +274,7 @@ Public Class Member
 
         ' The GUID column is compared as text, so the argument must be in the same text form SQL
         ' Server Compact gives the GUID. It is trimmed first.
-        sSQL = "SELECT * FROM Member WHERE CONVERT(nvarchar, SystemUserID) = '" & SystemUserID.Trim().Replace("'", "''") & "'"
+        sSQL = "SELECT * FROM Member WHERE CONVERT(nvarchar(36), SystemUserID) = '" & SystemUserID.Trim().Replace("'", "''") & "'"
 
         oReader = ExecuteSQLReturnDataReader(sSQL)
         While oReader.Read()
