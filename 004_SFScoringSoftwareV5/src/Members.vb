@@ -330,7 +330,7 @@ Public Class Members
                 Catch ex As Exception
                     data.Age = 0
                 End Try
-                data.LastUpdated = CDate(dr("LastUpdated"))
+                If Not dr("LastUpdated") Is System.DBNull.Value Then data.LastUpdated = CDate(dr("LastUpdated"))
                 data.CreateDate = CDate(dr("CreateDate"))
                 dc.Add(data)
             Next
@@ -390,7 +390,7 @@ Public Class Members
                 data.Gender = CType(dr("Gender"), String)
                 data.DOB = CDate(dr("DateOfBirth")).ToString
                 data.Age = CInt(Age(data.DOB, Now().ToShortDateString))
-                data.LastUpdated = CDate(dr("LastUpdated"))
+                If Not dr("LastUpdated") Is System.DBNull.Value Then data.LastUpdated = CDate(dr("LastUpdated"))
                 data.CreateDate = CDate(dr("CreateDate"))
                 dataCollection.Add(data)
             Next
@@ -541,7 +541,7 @@ Public Class Members
                 data.Gender = CType(dr("Gender"), String)
                 data.DOB = CDate(dr("DateOfBirth")).ToString
                 data.Age = CInt(Age(data.DOB, Now().ToShortDateString))
-                data.LastUpdated = CDate(dr("LastUpdated"))
+                If Not dr("LastUpdated") Is System.DBNull.Value Then data.LastUpdated = CDate(dr("LastUpdated"))
                 data.CreateDate = CDate(dr("CreateDate"))
                 dc.Add(data)
             Next
@@ -609,7 +609,7 @@ Public Class Members
                 Catch ex As Exception
                 End Try
                 data.Age = CInt(Age(data.DOB, Now().ToShortDateString))
-                data.LastUpdated = CDate(dr("LastUpdated"))
+                If Not dr("LastUpdated") Is System.DBNull.Value Then data.LastUpdated = CDate(dr("LastUpdated"))
                 data.CreateDate = CDate(dr("CreateDate"))
                 dataCollection.Add(data)
             Next
@@ -642,7 +642,7 @@ Public Class Members
         sqlcmd.Append("Member.LastUpdated,")
         sqlcmd.Append("Member.CreateDate")
         sqlcmd.Append(" FROM MEMBER")
-        If whereClause.IndexOf("RecordID") > 0 Then
+        If whereClause.IndexOf("RecordID") >= 0 Then
             sqlcmd.Append("  LEFT OUTER JOIN SurveyData on Member.SystemUserID = SurveyData.SystemUserID ")
         End If
         If whereClause.Length > 0 Then sqlcmd.Append(" WHERE " & whereClause)
