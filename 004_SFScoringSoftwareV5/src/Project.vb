@@ -267,7 +267,7 @@ Public Class Project
         sLoadErrorMessage = String.Empty
         ' The ID is matched against the nvarchar form of the GUID column. Trimming and
         ' doubling single quotes keeps the value inside one string literal.
-        sSQL = "SELECT * FROM Project WHERE CONVERT(nvarchar, ProjectID) = '" & ProjectID.Trim.Replace("'", "''") & "'"
+        sSQL = "SELECT * FROM Project WHERE CONVERT(nvarchar(36), ProjectID) = '" & ProjectID.Trim.Replace("'", "''") & "'"
 
         oTbl = dbGeneralObj.getDBRecords(sSQL, DataSource)
         If dbGeneralObj.SQLStatus = DBGeneral.Status.Failure Then
@@ -292,10 +292,10 @@ Public Class Project
                         .iRecallPeriodID = CType(IIf(oRow.IsNull("RecallPeriodID"), Integer.MinValue, oRow("RecallPeriodID")), Integer)
                         .sNormSet = CType(IIf(oRow.IsNull("NormSet"), String.Empty, oRow("NormSet")), String)
                         ' The flag columns are integers, and any nonzero value maps to True.
-                        .bCollectMemberInfoFlag = CType(IIf(oRow.IsNull("CollectMemberInfoFlag"), False, IIf(CType(oRow("CollectMemberInfoFlag"), Integer) = 0, False, True)), Boolean)
+                        .bCollectMemberInfoFlag = (Not oRow.IsNull("CollectMemberInfoFlag")) AndAlso CType(oRow("CollectMemberInfoFlag"), Integer) <> 0
                         .iScoringMethodID = CType(IIf(oRow.IsNull("ScoringMethodID"), Integer.MinValue, oRow("ScoringMethodID")), Integer)
-                        .bMedicalExpenditureFlag = CType(IIf(oRow.IsNull("MedicalExpenditureFlag"), False, IIf(CType(oRow("MedicalExpenditureFlag"), Integer) = 0, False, True)), Boolean)
-                        .bIncludeObliqueFlag = CType(IIf(oRow.IsNull("IncludeObliqueFlag"), False, IIf(CType(oRow("IncludeObliqueFlag"), Integer) = 0, False, True)), Boolean)
+                        .bMedicalExpenditureFlag = (Not oRow.IsNull("MedicalExpenditureFlag")) AndAlso CType(oRow("MedicalExpenditureFlag"), Integer) <> 0
+                        .bIncludeObliqueFlag = (Not oRow.IsNull("IncludeObliqueFlag")) AndAlso CType(oRow("IncludeObliqueFlag"), Integer) <> 0
                         ' The column is named LastUpdated, not LastUpdate. NormSetID,
                         ' ScoringMethodName, DQEStatus and ProjectPath are not read here.
                         .dtLastUpdate = CType(IIf(oRow.IsNull("LastUpdated"), Date.MinValue, oRow("LastUpdated")), Date)
