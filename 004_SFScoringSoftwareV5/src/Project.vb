@@ -302,8 +302,7 @@ Public Class Project
                         .dtCreateDate = CType(IIf(oRow.IsNull("CreateDate"), Date.MinValue, oRow("CreateDate")), Date)
 
                     End With
-                    ' ProjectBenchmarks.Load only adds items and never clears the list, so
-                    ' each call appends to what is already there. Its errors stay on that
+                    ' ProjectBenchmarks.Load replaces the list. Its errors stay on that
                     ' collection and do not set LoadErrorEncountered here. If the ProjectID
                     ' column was null, the benchmarks are loaded for Guid.Empty.
                     Me.ProjectBenchmarks.Load(gProjectID, DataSource)

@@ -27,12 +27,13 @@ Public Class ProjectBenchmarks
         Dim oSQLError As SqlCeError
 
         gProjectID = projectID
+        List.Clear()
         bLoaded = False
         bLoadErrorEncountered = False
         sLoadErrorMessage = String.Empty
         ' Guid.ToString gives the hyphenated 36-character form. This is compared with the
         ' converted ProjectID column.
-        sSQL = "SELECT * FROM ProjectBenchmarks WHERE CONVERT(nvarchar, ProjectID) = '" & projectID.ToString & "'"
+        sSQL = "SELECT * FROM ProjectBenchmarks WHERE CONVERT(nvarchar(36), ProjectID) = '" & projectID.ToString & "'"
 
 
         oTbl = dbGeneralObj.getDBRecords(sSQL, DataSource)
