@@ -284,8 +284,8 @@ Public Class SF10SurveyReport
     ''' <summary>
     ''' Loads the project, then the SF-10 record, then the member and their sessions. On success
     ''' Loaded is True. On failure LoadErrorEncountered and LoadErrorMessage are set and Loaded
-    ''' stays False. The three status fields are reset first so the same instance can be loaded
-    ''' again.
+    ''' stays False. The status fields, the member and session flags and the previous survey's
+    ''' values are reset first so the same instance can be loaded again.
     ''' </summary>
     Public Sub LoadReport(ByVal ProjectID As String, ByVal SystemRecordID As String, ByVal DataSource As String, sReportType As String)
 
@@ -300,6 +300,11 @@ Public Class SF10SurveyReport
         _Loaded = False
         _LoadErrorEncountered = False
         _LoadErrorMessage = String.Empty
+        _HasMemberInfo = False
+        _HasMultipleSessions = False
+        _PreviousSurveyDate = Date.MinValue
+        _PreviousPhysicalHealthSummary = Integer.MinValue
+        _PreviousMentalHealthSummary = Integer.MinValue
 
         'Load the Project
         oThisProject.Load(ProjectID, DataSource)
