@@ -825,29 +825,29 @@ Public Class SFMHSurveyReport
                         ' follows the current culture, so readers of the string must parse dates
                         ' the same way.
                         If _PHSHistory <> "" Then
-                            Me._PHSHistory = sPHSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(2 * (Math.Round(oSurveyData.PCS, 0) - 10)) & "|" & _PHSHistory
+                            Me._PHSHistory = sPHSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(IIf(oSurveyData.PCS = Double.MinValue, -1, 2 * (Math.Round(oSurveyData.PCS, 0) - 10))) & "|" & _PHSHistory
                         Else
-                            Me._PHSHistory = sPHSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(2 * (Math.Round(oSurveyData.PCS, 0) - 10))
+                            Me._PHSHistory = sPHSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(IIf(oSurveyData.PCS = Double.MinValue, -1, 2 * (Math.Round(oSurveyData.PCS, 0) - 10)))
                         End If
 
                         If _MHSHistory <> "" Then
-                            Me._MHSHistory = sMHSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(2 * (Math.Round(oSurveyData.MCS, 0) - 10)) & "|" & _MHSHistory
+                            Me._MHSHistory = sMHSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(IIf(oSurveyData.MCS = Double.MinValue, -1, 2 * (Math.Round(oSurveyData.MCS, 0) - 10))) & "|" & _MHSHistory
                         Else
-                            Me._MHSHistory = sMHSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(2 * (Math.Round(oSurveyData.MCS, 0) - 10))
+                            Me._MHSHistory = sMHSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(IIf(oSurveyData.MCS = Double.MinValue, -1, 2 * (Math.Round(oSurveyData.MCS, 0) - 10)))
                         End If
 
                         If _MSHistory <> "" Then
                             ' The MH enhanced chart value is simply doubled: 17 gives 34.
-                            Me._MSHistory = sMSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(2 * (Math.Round(oSurveyData.MHEnhancedScore, 0) - 0)) & "|" & _MSHistory
+                            Me._MSHistory = sMSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(IIf(oSurveyData.MHEnhancedScore = Double.MinValue, -1, 2 * (Math.Round(oSurveyData.MHEnhancedScore, 0) - 0))) & "|" & _MSHistory
                         Else
-                            Me._MSHistory = sMSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(2 * (Math.Round(oSurveyData.MHEnhancedScore, 0) - 0))
+                            Me._MSHistory = sMSSessionValue & "," & oSurveyData.SurveyDate.ToShortDateString() & "," & CStr(IIf(oSurveyData.MHEnhancedScore = Double.MinValue, -1, 2 * (Math.Round(oSurveyData.MHEnhancedScore, 0) - 0)))
                         End If
 
                     Next
                 End If
 
-                ' Only reached when no earlier step exited the method.
-                _Loaded = True
+                ' Only reached when no earlier step exited the method; stays False if a step recorded an error.
+                _Loaded = Not _LoadErrorEncountered
 
             Else
                 _LoadErrorEncountered = True
