@@ -964,50 +964,50 @@ Public Class [SFPAINSurveyReport]
                             sTmpPainImpact = Math.Round(oCurrentSurvey.PAINIMPACTWMLSCORE, 0).ToString()
                         End If
 
-                        ' Only -1 counts as missing here; any other negative answer is shown as
-                        ' its rounded value.
-                        If oCurrentSurvey.FPain1_Response <> -1 Then
+                        ' Any negative answer, including a skipped one, counts as missing
+                        ' here.
+                        If oCurrentSurvey.FPain1_Response >= 0 Then
                             sTmpPainSeverity = Math.Round(oCurrentSurvey.FPain1_Response, 0).ToString()
                         End If
 
                         'Physical Health Score History
                         If _PHSHistory <> "" Then
                             'New sessions should be prepended so they all show in the display
-                            _PHSHistory = sTmpPCS & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & 3 * (Math.Round(oCurrentSurvey.PCS, 0) - 30) & "|" & _PHSHistory
+                            _PHSHistory = sTmpPCS & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & IIf(oCurrentSurvey.PCS <> Double.MinValue, 3 * (Math.Round(oCurrentSurvey.PCS, 0) - 30), sTmpPCS) & "|" & _PHSHistory
                         Else
-                            _PHSHistory = sTmpPCS & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & 3 * (Math.Round(oCurrentSurvey.PCS, 0) - 30)
+                            _PHSHistory = sTmpPCS & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & IIf(oCurrentSurvey.PCS <> Double.MinValue, 3 * (Math.Round(oCurrentSurvey.PCS, 0) - 30), sTmpPCS)
                         End If
 
                         'Mental Health Score History
                         If _MHSHistory <> "" Then
                             'New sessions should be prepended so they all show in the display
-                            _MHSHistory = sTmpMCS & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & 3 * (Math.Round(oCurrentSurvey.MCS, 0) - 30) & "|" & _MHSHistory
+                            _MHSHistory = sTmpMCS & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & IIf(oCurrentSurvey.MCS <> Double.MinValue, 3 * (Math.Round(oCurrentSurvey.MCS, 0) - 30), sTmpMCS) & "|" & _MHSHistory
                         Else
                             ' This uses the same 3 × (score − 30) scale as the physical chart, so
                             ' an MCS of 45 gives 45.
-                            _MHSHistory = sTmpMCS & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & 3 * (Math.Round(oCurrentSurvey.MCS, 0) - 30)
+                            _MHSHistory = sTmpMCS & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & IIf(oCurrentSurvey.MCS <> Double.MinValue, 3 * (Math.Round(oCurrentSurvey.MCS, 0) - 30), sTmpMCS)
                         End If
 
                         'Pain Impact History
                         If _PIHistory <> "" Then
                             'New sessions should be prepended so they all show in the display
-                            _PIHistory = sTmpPainImpact & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & 2 * (Math.Round(oCurrentSurvey.PAINIMPACTWMLSCORE, 0) - 20) & "|" & _PIHistory
+                            _PIHistory = sTmpPainImpact & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & IIf(oCurrentSurvey.PAINIMPACTWMLSCORE <> Double.MinValue, 2 * (Math.Round(oCurrentSurvey.PAINIMPACTWMLSCORE, 0) - 20), sTmpPainImpact) & "|" & _PIHistory
                         Else
                             ' The pain impact chart value is 2 × (rounded score − 20), so 60 gives
                             ' 80. This branch sets the PIHistory property, whose setter stores the
                             ' same field.
-                            PIHistory = sTmpPainImpact & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & 2 * (Math.Round(oCurrentSurvey.PAINIMPACTWMLSCORE, 0) - 20)
+                            PIHistory = sTmpPainImpact & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & IIf(oCurrentSurvey.PAINIMPACTWMLSCORE <> Double.MinValue, 2 * (Math.Round(oCurrentSurvey.PAINIMPACTWMLSCORE, 0) - 20), sTmpPainImpact)
                         End If
 
                         'Pain Severity History
                         If _PSHistory <> "" Then
                             'New sessions should be prepended so they all show in the display
-                            _PSHistory = sTmpPainSeverity & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & 24.0 * (Math.Round(oCurrentSurvey.FPain1_Response, 0) - 1) & "|" & _PSHistory
+                            _PSHistory = sTmpPainSeverity & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & IIf(oCurrentSurvey.FPain1_Response >= 0, 24.0 * (Math.Round(oCurrentSurvey.FPain1_Response, 0) - 1), sTmpPainSeverity) & "|" & _PSHistory
                         Else
                             ' The pain severity chart value is 24 × (rounded answer − 1), so
                             ' answers 1 to 6 map to 0, 24, 48, 72, 96 and 120. The 24.0 literal
                             ' makes the product a Double.
-                            _PSHistory = sTmpPainSeverity & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & 24.0 * (Math.Round(oCurrentSurvey.FPain1_Response, 0) - 1)
+                            _PSHistory = sTmpPainSeverity & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & IIf(oCurrentSurvey.FPain1_Response >= 0, 24.0 * (Math.Round(oCurrentSurvey.FPain1_Response, 0) - 1), sTmpPainSeverity)
                         End If
                     Next
                 End If
