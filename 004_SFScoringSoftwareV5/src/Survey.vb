@@ -482,8 +482,7 @@ Public Class Survey
 
 
     ''' <summary>
-    ''' Walks the global oCurrentSurvey, not Me. The items reset are this survey's only when
-    ''' this survey is the current one.
+    ''' Walks this survey's own scales and resets their items.
     ''' </summary>
     Public Sub ClearResponses()
 
@@ -491,7 +490,7 @@ Public Class Survey
         Dim oScaleItem As Item
 
 
-        For Each oScale In oCurrentSurvey.Scales
+        For Each oScale In Me.colScales
             For Each oScaleItem In oScale.Items
                 ' Stored as the string "-1" on every item of every scale.
                 oScaleItem.ResponseValue = "-1"
