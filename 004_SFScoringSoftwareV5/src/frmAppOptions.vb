@@ -31,7 +31,7 @@ Public Class frmAppOptions
         Try
             chkValidation.Checked = bValidateInput
         Catch ex As Exception
-            chkSilentMode.Checked = False
+            chkValidation.Checked = False
         End Try
         Try
             txtDefaultMissingDataMask.Text = sDefaultMissingDataMask
