@@ -256,6 +256,7 @@ Public Class frmDataImport
 
         ' One connection serves the whole loop and is closed after the DQE status update.
         Call OpenConnection(oCurrentProject.ProjectPath)
+        Try
 
         For Each dgRow In dgDataGrid.Rows
             ' Counts rows attempted. It is decremented when a row is skipped for lack of credits,
@@ -299,10 +300,12 @@ Public Class frmDataImport
                     End Try
                     oCurrentMember.SystemUserID = Guid.NewGuid
                     Try
-                        ' A failure saving the member is ignored, and the survey row is still
-                        ' scored and saved.
+                        ' A failure saving the member skips the row, which is then reported as
+                        ' not saved.
                         SaveMemberInfo()
                     Catch ex As Exception
+                        bAllRowsSaved = False
+                        Continue For
                     End Try
                 Else
                     oCurrentMember.LoadByUserID(sUserID, oCurrentProject.ProjectPath)
@@ -366,7 +369,11 @@ Public Class frmDataImport
         Catch ex As Exception
         End Try
 
-        CloseConnection()
+        Finally
+            CloseConnection()
+            Cursor = Cursors.Default
+            cmdBrowse.Enabled = True
+        End Try
         If bAllRowsSaved = True Then
             MsgBox("Data successfully imported, scored, and saved to project database.", , "Data Import Successful")
         Else
