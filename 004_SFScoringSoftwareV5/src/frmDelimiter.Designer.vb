@@ -119,7 +119,7 @@ Partial Public Class frmDelimiter
         '
         'HelpProvider1
         '
-        Me.HelpProvider1.HelpNamespace = "C:\Projects\QMDesktopApp.NET\QMDesktopApp\bin\QMDesktopApp.chm"
+        Me.HelpProvider1.HelpNamespace = modMain.sHelpPath
         '
         'frmDelimiter
         '
