@@ -212,8 +212,8 @@ Public Class frmMain
         Try
             If MsgBox("Are you sure you want to delete the project? All data that has been entered will be permanently deleted.", MsgBoxStyle.OkCancel, "Delete Project") = MsgBoxResult.Ok Then
                 ' The file skips the Recycle Bin, and if the user cancels the error dialog,
-                ' nothing is thrown.
-                My.Computer.FileSystem.DeleteFile(sPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
+                ' an exception is thrown.
+                My.Computer.FileSystem.DeleteFile(sPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.ThrowException)
                 RemoveProjectFromXML(sPath)
                 tsStatusLabel.Text = "Deleted Project:" & sPath
                 LoadRecentProjectsTreeview()
