@@ -69,12 +69,14 @@ Public Class frmReport
                 ' Every benchmark column shares the name "BenchmarkReport", so the header text is
                 ' the only thing that tells them apart: "Foo Report" gives "Foo".
                 sSpecialFunction = sColumnHeaderText.Replace("Report", "").Trim
+            Case Else
+                Exit Sub
         End Select
 
         Dim sProjectId As String = modMain.oCurrentProject.ProjectID.ToString
-        ' The record comes from the row of the first selected cell, not from e.RowIndex, and is
+        ' The record comes from the clicked row (e.RowIndex), and is
         ' read by column name, so SystemRecordID must stay in the grid even while hidden.
-        Dim sSystemRecordId As String = Me.DataGridView1.Rows(Me.DataGridView1.SelectedCells(0).RowIndex).Cells("SystemRecordID").Value.ToString
+        Dim sSystemRecordId As String = Me.DataGridView1.Rows(e.RowIndex).Cells("SystemRecordID").Value.ToString
         Dim sProjectPath As String = modMain.oCurrentProject.ProjectPath
 
         frmRespondentReportWebBrowser.loadDisplayReport(sProjectId, sSystemRecordId, sProjectPath, sReportType, sSpecialFunction)
