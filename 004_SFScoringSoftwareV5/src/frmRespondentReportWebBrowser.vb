@@ -344,7 +344,7 @@ Public Class frmRespondentReportWebBrowser
 			' Alt and Src are appended to the template's values, which act as prefixes. This
 			' relies on a freshly loaded document.
 			oElement.SetAttribute("Alt", oElement.GetAttribute("Alt") & oSurveyReport.CurrentPhysicalHealthSummary)
-			oElement.SetAttribute("Src", oElement.GetAttribute("Src") & getSummaryScaleScoreImageSuffix(oSurveyReport.CurrentPhysicalHealthSummary).Replace("score", "sf-10-"))
+			oElement.SetAttribute("Src", oElement.GetAttribute("Src") & "sf-10-" & getSummaryScaleScoreImageSuffix(oSurveyReport.CurrentPhysicalHealthSummary))
 
 			oElement = oDocument.GetElementById("CurrentPhysicalHealthChartSummaryImage2")
             oElement.SetAttribute("Alt", oElement.GetAttribute("Alt") & oSurveyReport.CurrentPhysicalHealthSummary)
