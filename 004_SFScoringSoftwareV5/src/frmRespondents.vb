@@ -214,7 +214,7 @@ Public Class frmRespondents
                 Else
                     ' DOB is matched exactly in sortable format. For example, 3/5/1980 becomes
                     ' '1980-03-05T00:00:00'.
-                    sSQLWhere = " Member.DateOfBirth='" & Date.Parse(Replace(txtSearchDOB.Text.Trim, ",", "''")).ToString("s") & "' "
+                    sSQLWhere = " Member.DateOfBirth='" & Date.Parse(txtSearchDOB.Text.Trim).ToString("s") & "' "
                 End If
             Else
                 sSQLWhere = String.Empty
