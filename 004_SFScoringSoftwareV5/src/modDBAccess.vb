@@ -167,11 +167,11 @@ Friend Module modDBAccess
             ' ExecuteNonQuery gives the affected row count for INSERT, UPDATE and DELETE, and -1
             ' for other statements.
             iReturn = oCommand.ExecuteNonQuery()
-
-            oCommand.Dispose()
-            oCommand = Nothing
         Catch ex As Exception
             Throw ex
+        Finally
+            oCommand.Dispose()
+            oCommand = Nothing
         End Try
 
         Return iReturn 'Return the number of records that were successfully updated.
