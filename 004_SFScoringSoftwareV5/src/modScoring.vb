@@ -66,6 +66,7 @@ Module modScoring
             cmdInsert.Dispose() : cmdInsert = Nothing
 
         Catch ex As Exception
+            If cmdInsert IsNot Nothing Then cmdInsert.Dispose()
             ' The original exception type is replaced by a plain Exception carrying the message
             ' plus this suffix.
             Throw New Exception(ex.Message & " Unable to Save the Member Information")
