@@ -105,10 +105,11 @@ Module modXmlUtil
     End Function
 
     Public Sub WriteXmlToFile(ByVal sFileName As String, ByVal xmlDoc As XmlDocument)
-        Dim oStreamWriter As StreamWriter = New StreamWriter(sFileName)
-        Dim oTxtWriter As New XmlTextWriter(oStreamWriter)
-        xmlDoc.WriteTo(oTxtWriter)
-        oStreamWriter.Close()
+        Using oStreamWriter As StreamWriter = New StreamWriter(sFileName)
+            Dim oTxtWriter As New XmlTextWriter(oStreamWriter)
+            xmlDoc.WriteTo(oTxtWriter)
+            oStreamWriter.Close()
+        End Using
     End Sub
 
     Public Function TransformXML(ByVal sXMLDoc As String, ByVal sXSLTDoc As String, ByVal xslArgList As XsltArgumentList) As String
@@ -165,7 +166,7 @@ Module modXmlUtil
         Dim i As Integer
 
         For i = 0 To args.GetLength(0) - 1
-            If i Mod 2 = 0 And i + 1 <= args.GetLength(0) Then
+            If i Mod 2 = 0 And i + 1 < args.GetLength(0) Then
                 xslArgList.AddParam(args(i).ToString, "", args(i + 1))
             End If
         Next
