@@ -134,14 +134,16 @@ Public Class Common
 	Public Sub min_and_max(ByRef arr As Object, ByRef min As Double, ByRef max As Double)
 
 		Dim itm As Object
+		Dim minUnset As Boolean = (min = 0)
+		Dim maxUnset As Boolean = (max = 0)
 
 		For Each itm In arr
 
-			' A current min or max of zero counts as not yet set, so passing 0 starts from the
+			' A starting min or max of zero counts as not yet set, so passing 0 starts from the
 			' first item.
-			If (min = 0 Or itm < min) Then min = itm
+			If (minUnset Or itm < min) Then min = itm : minUnset = False
 
-			If (max = 0 Or itm > max) Then max = itm
+			If (maxUnset Or itm > max) Then max = itm : maxUnset = False
 
 		Next
 
