@@ -245,6 +245,16 @@ Public Class MOSSleep12
         Dim SLP6Mean As Double = -1
         Dim SLP9Mean As Double = -1
 
+        pSLP_DIST = -1
+        pSLP_SNORE = -1
+        pSLP_SOB = -1
+        pSLP_ADQ = -1
+        pSLP_SM = -1
+        pSLP_I6 = -1
+        pSLP_I9 = -1
+        pSLP_I6_NBS = -1
+        pSLP_I9_NBS = -1
+
         ' Recoding must run before every count and mean below, because those read only the recoded
         ' fields. Any answer outside its valid range becomes -1 and is left out of every subscale.
         pSLEEP1Recoded = FlipAndRecode(pSLEEP1Response, 5)
