@@ -249,9 +249,9 @@ Public Class MOSSleep12Revised2010
     End Sub
     ''' <summary>
     ''' Recodes the items, scores each subscale whose answered-item count meets the estim_rule
-    ''' minimum, sets SLPOP1, then standardizes with the recall_period norms. Results are written
-    ''' only for scales that are scored; the others keep their current value, which is -1 on a fresh
-    ''' instance. Without SetResponses every item is missing and every score stays -1.
+    ''' minimum, sets SLPOP1, then standardizes with the recall_period norms. All results are reset
+    ''' to -1 first, so scales that are not scored read -1. Without SetResponses every item is
+    ''' missing and every score stays -1.
     ''' </summary>
     Public Sub ScoreItems()
         Dim BelowMinsboolconsid_DIST, BelowMinsboolconsid_ADQ, BelowMinsboolconsid_SM, _
@@ -276,6 +276,22 @@ Public Class MOSSleep12Revised2010
         SLEEP_SM = -1
         SLEEP_I6 = -1
         SLEEP_I9 = -1
+
+        pSLP_DIST = -1
+        pSLP_SNORE = -1
+        pSLP_SOB = -1
+        pSLP_ADQ = -1
+        pSLP_SM = -1
+        pSLP_I6 = -1
+        pSLP_I9 = -1
+        pSLP_D_NBS = -1
+        pSLP_SN_NBS = -1
+        pSLP_SOB_NBS = -1
+        pSLP_ADQ_NBS = -1
+        pSLP_SM_NBS = -1
+        pSLP_I6_NBS = -1
+        pSLP_I9_NBS = -1
+        pSLPOP1 = -1
 
         ' Each flag turns True only when its scale's count reaches the minimum for the current
         ' estim_rule, and only a True flag lets the scale be scored.
@@ -457,7 +473,7 @@ Public Class MOSSleep12Revised2010
         'The recall period for these individuals was 4 weeks.
         If (pSLEEP2Recoded <> -1) Then
             ' Item 2 holds whole hours, so only 7 or 8 gives 1. Every other valid answer,
-            ' including 0, gives 0. A missing item 2 leaves SLPOP1 as it was.
+            ' including 0, gives 0. A missing item 2 leaves SLPOP1 at -1.
             If (pSLEEP2Recoded >= 7) And (pSLEEP2Recoded <= 8) Then
                 pSLPOP1 = 1
             Else
