@@ -143,6 +143,9 @@ Public Class MOSSleep6
         nSLEEP_I6 = -1
         Dim SLEEP_I6 As Double
         SLEEP_I6 = -1
+        pSLP_I6 = -1
+        pSLP_I6_NBS = -1
+        pScored = False
 
         'Recode all of the items to the range 1 to 6
         pSLEEP4Recoded = FlipAndRecode(pSLEEP4Response)
@@ -160,8 +163,7 @@ Public Class MOSSleep6
         'Get the number of items used in the scale's computation for the respondent.
         nSLEEP_I6 = GetSLP6N()
         ' Below the minimum (all 6 items for rule 0, 3 for rule 2) the method returns early. The
-        ' score and SLP_I6_NBS keep their current value (-1 on a fresh instance), and Scored stays
-        ' False.
+        ' score and SLP_I6_NBS stay -1, and Scored stays False.
         If pMDERule = 0 Then
             If (nSLEEP_I6 < 6) Then
                 Exit Sub
