@@ -145,6 +145,9 @@ Public Class MOSSleep6Revised2010
         pSLEEP8Recoded = Recode(pSLEEP8Response)
         pSLEEP9Recoded = Recode(pSLEEP9Response)
         pSLEEP12Recoded = FlipAndRecode(pSLEEP12Response)
+        pSLP_I6 = -1
+        pSLP_I6_NBS = -1
+        pScored = False
         n = GetSLP6N()
         ' Rule 0 needs all six items. Rule 2 accepts three or more. Too few items returns without
         ' setting Scored.
