@@ -175,7 +175,8 @@ Public Class SF12v2
          Dim responseDict As Dictionary(Of String, Double) = New Dictionary(Of String, Double)()
          responseDict.Clear()
          For Each item In SCALES.item(scale)
-            Dim val = mResponses(item)
+            Dim val As Double = 0
+            mResponses.TryGetValue(item, val)
             If (mResponses.ContainsKey(item) = False Or _
                 common.in_range(ITEMS(item), val) = False) Then
                If val Then
@@ -492,37 +493,37 @@ Public Class SF12v2
 
       Dim newPFResp, newRPResp, newBPResp, newVTResp, newSFResp, newREResp, newMHResp As Integer
 
-      If common.in_range(ITEMS("PF02"), mResponses("PF02")) Then
+      If mResponses.ContainsKey("PF02") AndAlso common.in_range(ITEMS("PF02"), mResponses("PF02")) Then
          newPFResp = CInt(mResponses("PF02"))
       Else
          newPFResp = -1
       End If
-      If common.in_range(ITEMS("RP03"), mResponses("RP03")) Then
+      If mResponses.ContainsKey("RP03") AndAlso common.in_range(ITEMS("RP03"), mResponses("RP03")) Then
          newRPResp = CInt(mResponses("RP03"))
       Else
          newRPResp = -1
       End If
-      If common.in_range(ITEMS("BP02"), mResponses("BP02")) Then
+      If mResponses.ContainsKey("BP02") AndAlso common.in_range(ITEMS("BP02"), mResponses("BP02")) Then
          newBPResp = CInt(mResponses("BP02"))
       Else
          newBPResp = -1
       End If
-      If common.in_range(ITEMS("VT02"), mResponses("VT02")) Then
+      If mResponses.ContainsKey("VT02") AndAlso common.in_range(ITEMS("VT02"), mResponses("VT02")) Then
          newVTResp = CInt(mResponses("VT02"))
       Else
          newVTResp = -1
       End If
-      If common.in_range(ITEMS("SF02"), mResponses("SF02")) Then
+      If mResponses.ContainsKey("SF02") AndAlso common.in_range(ITEMS("SF02"), mResponses("SF02")) Then
          newSFResp = CInt(mResponses("SF02"))
       Else
          newSFResp = -1
       End If
-      If common.in_range(ITEMS("RE02"), mResponses("RE02")) Then
+      If mResponses.ContainsKey("RE02") AndAlso common.in_range(ITEMS("RE02"), mResponses("RE02")) Then
          newREResp = CInt(mResponses("RE02"))
       Else
          newREResp = -1
       End If
-      If common.in_range(ITEMS("MH04"), mResponses("MH04")) Then
+      If mResponses.ContainsKey("MH04") AndAlso common.in_range(ITEMS("MH04"), mResponses("MH04")) Then
          newMHResp = CInt(mResponses("MH04"))
       Else
          newMHResp = -1
