@@ -744,7 +744,7 @@ Public Class MOSSleepRevised2010SurveyReport
         Else
             '-- throw a Load error
             _LoadErrorEncountered = True
-            _LoadErrorMessage = IIf(oSurvey.LoadErrorEncountered = True, oSurvey.LoadErrorMessage, "ERR: SystemRecordID '" & SystemRecordID & "' NOT FOUND.")
+            _LoadErrorMessage = IIf(oThisProject.LoadErrorEncountered, oThisProject.LoadErrorMessage, "ERR: Project ID '" & ProjectID & "' NOT FOUND.")
         End If
     End Sub
 

@@ -361,7 +361,7 @@ Public Class RIS6SurveyReport
       Else
         _LoadErrorEncountered = True
         ' This branch runs when the project did not load.
-        _LoadErrorMessage = IIf(oSService.LoadErrorEncountered, oSService.LoadErrorMessage, "ERR: SystemRecordID '" & SystemRecordID & "' NOT FOUND.")
+        _LoadErrorMessage = IIf(oProject.LoadErrorEncountered, oProject.LoadErrorMessage, "ERR: Project ID '" & ProjectID & "' NOT FOUND.")
       End If
   End Sub
 #End Region

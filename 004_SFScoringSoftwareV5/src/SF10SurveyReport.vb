@@ -442,7 +442,7 @@ Public Class SF10SurveyReport
 
         Else
             _LoadErrorEncountered = True
-            _LoadErrorMessage = IIf(oSF10Survey.LoadErrorEncountered, oSF10Survey.LoadErrorMessage, "ERR: SystemRecordID '" & SystemRecordID & "' NOT FOUND.")
+            _LoadErrorMessage = IIf(oThisProject.LoadErrorEncountered, oThisProject.LoadErrorMessage, "ERR: Project ID '" & ProjectID & "' NOT FOUND.")
         End If
     End Sub
 
