@@ -490,7 +490,7 @@ Public Class MemberSessionsData
         If Not SystemRecordID = "" Then
             ' Needed to make sure remove any records dated later than current record.
 
-            strSQL = ("select SurveyDate, CreateDate from SurveyData where CONVERT(nvarchar, SystemRecordID) = '" & SystemRecordID.Trim.Replace("'", "''") & "' ")
+            strSQL = ("select SurveyDate, CreateDate from SurveyData where CONVERT(nvarchar(36), SystemRecordID) = '" & SystemRecordID.Trim.Replace("'", "''") & "' ")
             drcCollection = oDB.getDBRecords(strSQL, DataSource)
             For Each rec As DataRow In drcCollection.Rows
                 bContinue = True
@@ -503,7 +503,7 @@ Public Class MemberSessionsData
 
         ' Single quotes are doubled so the ID stays inside the SQL string literal.
         strSQL = ("SELECT SystemRecordID FROM SurveyData " & _
-            "WHERE CONVERT(nvarchar, SystemUserID) = '" & SystemUserID.Trim.Replace("'", "''") & "' ")
+            "WHERE CONVERT(nvarchar(36), SystemUserID) = '" & SystemUserID.Trim.Replace("'", "''") & "' ")
 
         If bContinue Then
             strSQL += " AND ("

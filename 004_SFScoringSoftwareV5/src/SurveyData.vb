@@ -538,7 +538,7 @@ Public Class SurveyData
     ' Doubling single quotes keeps an apostrophe in the ID from ending the literal.
     Dim SQLSelect As String = _
           "SELECT * FROM SurveyData " & _
-          "WHERE CONVERT(nvarchar, SystemRecordID) = '" & SystemRecordID.Trim.Replace("'", "''") & "'"
+          "WHERE CONVERT(nvarchar(36), SystemRecordID) = '" & SystemRecordID.Trim.Replace("'", "''") & "'"
 
     'Query for Database records based upon our select statement.
     dtSearch = oDBGeneral.getDBRecords(SQLSelect, DataSource)

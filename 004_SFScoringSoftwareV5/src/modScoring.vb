@@ -190,7 +190,7 @@ Module modScoring
             cmdInsert.Dispose()
 
             ' The item columns are set from the survey config, each to a whole number or NULL.
-            ExecuteSQLReturnNothing("UPDATE SurveyData SET " & GetItemResponseUpdateString() & " WHERE CONVERT(nvarchar, SystemRecordID) = '" & oCurrentSurvey.SystemRecordID.ToString & "'")
+            ExecuteSQLReturnNothing("UPDATE SurveyData SET " & GetItemResponseUpdateString() & " WHERE CONVERT(nvarchar(36), SystemRecordID) = '" & oCurrentSurvey.SystemRecordID.ToString & "'")
             Return -1
         Catch ex As Exception
             MsgBox("Unable to save the survey data. The error returned was:  " & ex.Message, MsgBoxStyle.Exclamation, "Error Saving Survey")
