@@ -193,6 +193,7 @@ Module modScoring
             ExecuteSQLReturnNothing("UPDATE SurveyData SET " & GetItemResponseUpdateString() & " WHERE CONVERT(nvarchar(36), SystemRecordID) = '" & oCurrentSurvey.SystemRecordID.ToString & "'")
             Return -1
         Catch ex As Exception
+            If cmdInsert IsNot Nothing Then cmdInsert.Dispose()
             MsgBox("Unable to save the survey data. The error returned was:  " & ex.Message, MsgBoxStyle.Exclamation, "Error Saving Survey")
             Return 0
         End Try
