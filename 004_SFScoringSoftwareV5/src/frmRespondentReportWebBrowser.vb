@@ -358,7 +358,7 @@ Public Class frmRespondentReportWebBrowser
 
 			oElement = oDocument.GetElementById("CurrentMentalHealthChartSummaryImage1")
 			oElement.SetAttribute("Alt", oElement.GetAttribute("Alt") & oSurveyReport.CurrentMentalHealthSummary)
-            oElement.SetAttribute("Src", oElement.GetAttribute("Src") & getSummaryScaleScoreImageSuffix(oSurveyReport.CurrentMentalHealthSummary).Replace("score", "sf-10-"))
+            oElement.SetAttribute("Src", oElement.GetAttribute("Src") & "sf-10-" & getSummaryScaleScoreImageSuffix(oSurveyReport.CurrentMentalHealthSummary))
 
             oElement = oDocument.GetElementById("CurrentMentalHealthChartSummaryImage2")
             oElement.SetAttribute("Src", oElement.GetAttribute("Src") & "sf-10-PSSAge" & oSurveyReport.AgeLabel.Replace(" ", "") & ".gif")
