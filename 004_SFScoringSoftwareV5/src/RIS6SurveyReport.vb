@@ -342,7 +342,7 @@ Public Class RIS6SurveyReport
 
             If oSService.RIS6Score <> Double.MinValue Then
               ' The session score is written as stored, not rounded like the current score.
-              sColLoopHeading = oSService.RIS6Score.ToString
+              sColLoopHeading = oSService.RIS6Score.ToString(System.Globalization.CultureInfo.InvariantCulture)
             End If
             ' ---Report is not currently set up to store NO ANSWER VALUES---
 
