@@ -61,4 +61,15 @@ Public Class RALDAFENTests
         Assert.Equal(-1.0, sf.results("SF6D_R2"))
     End Sub
 
+    <Fact>
+    Public Sub SF12v2ItemLeftOutIsScoredAsMissing()
+        Dim sf As New SF12v2
+        sf.norms = 1
+        sf.clear()
+        sf.responses = New Dictionary(Of String, Double) From {{"PF02", 3}, {"PF04", 3}, {"RP02", 5}, {"RP03", 5}, {"BP02", 1}, {"GH01", 1}, {"VT02", 1}, {"SF02", 5}, {"RE03", 5}, {"MH03", 1}, {"MH04", 5}}
+        sf.score()
+        Assert.Equal(100.0, sf.results("PF"))
+        Assert.Equal(-1.0, sf.results("SF6D_R2"))
+    End Sub
+
 End Class

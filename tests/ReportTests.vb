@@ -124,4 +124,37 @@ Public Class ReportTests
         Assert.Equal(29, oReport.PreviousMentalHealthSummary)
     End Sub
 
+    <Fact>
+    Public Sub ACTReportLoadedAgainShowsOnlyTheRespondentsSessions()
+        If RanInProgramProcess() Then Return
+        StartProgram()
+        CreateProject("ACT Test", Surveys.SurveyID.ACT)
+        Dim oMember As New Member With {.SystemUserID = Guid.NewGuid(), .DOB = "3/4/1970", .Gender = "M", .UserID = "U1"}
+        SaveRecord(oMember, "R1", #1/10/2024#, "")
+        SaveRecord(oMember, "R2", #2/10/2024#, "")
+
+        ' The report window loads the same model again for the next report it shows.
+        Dim oReport As New ACTSurveyReport
+        For i As Integer = 1 To 2
+            oReport.LoadReport(oCurrentProject.ProjectID.ToString, oCurrentSurvey.SystemRecordID.ToString, oCurrentProject.ProjectPath, "respondent")
+        Next
+
+        Assert.Equal("5," & #1/10/2024#.ToShortDateString & "|5," & #2/10/2024#.ToShortDateString, oReport.ColData)
+    End Sub
+
+    <Fact>
+    Public Sub MOSSleepReportNamesTheProblemAreaOfTheLowScale()
+        If RanInProgramProcess() Then Return
+        StartProgram()
+        CreateProject("MOS Report", Surveys.SurveyID.MOSSleep12Revised2010, False)
+        ' Disturbance answers that score below 45, adequacy answers that score well above it.
+        Assert.True(EnterRecord(ScoringTests.Answers(ScoringTests.MOS12_ITEMS, "2,7,1,1,3,1,2,2,2,3,2,1")))
+
+        Dim oReport As New MOSSleepRevised2010SurveyReport
+        oReport.LoadReport(oCurrentProject.ProjectID.ToString, ReadSurveyData().Rows(0)("SystemRecordID").ToString, oCurrentProject.ProjectPath, "respondent")
+
+        Assert.Contains("<li>awakening during your sleep time and having trouble falling asleep again</li>", oReport.InterpText)
+        Assert.DoesNotContain("feel rested", oReport.InterpText)
+    End Sub
+
 End Class

@@ -8,7 +8,7 @@ Public Class ScoringTests
     ''' <summary>The healthiest answer to every SF-36 item.</summary>
     Friend Const SF36_BEST As String = "1,3,3,3,3,3,3,3,3,3,3,5,5,5,5,1,1,1,5,1,5,1,1,1,5,5,1,5,5,5,5,5,5,1,5,1"
     Private Const SF12_ITEMS As String = "PF02,PF04,RP02,RP03,BP02,GH01,VT02,SF02,RE02,RE03,MH03,MH04"
-    Private Const MOS12_ITEMS As String = "SLEEP1,SLEEP2,SLEEP3,SLEEP4,SLEEP5,SLEEP6,SLEEP7,SLEEP8,SLEEP9,SLEEP10,SLEEP11,SLEEP12"
+    Friend Const MOS12_ITEMS As String = "SLEEP1,SLEEP2,SLEEP3,SLEEP4,SLEEP5,SLEEP6,SLEEP7,SLEEP8,SLEEP9,SLEEP10,SLEEP11,SLEEP12"
 
     Friend Shared Function Answers(ByVal sItems As String, ByVal sValues As String) As Dictionary(Of String, String)
         Dim colAnswers As New Dictionary(Of String, String)
