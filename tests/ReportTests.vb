@@ -143,6 +143,28 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub RespondentReportButtonOpensTheReportOfItsOwnRow()
+        If RanInProgramProcess() Then Return
+        StartProgram()
+        CreateProject("Report Rows", Surveys.SurveyID.SF36v2)
+        SaveRecord(New Member With {.SystemUserID = Guid.NewGuid(), .DOB = "3/4/1970", .Gender = "M", .UserID = "U1"}, "R1", #1/10/2024#, "")
+        SaveRecord(New Member With {.SystemUserID = Guid.NewGuid(), .DOB = "3/4/1970", .Gender = "M", .UserID = "U2"}, "R2", #2/10/2024#, "")
+        ReloadProjectMain()
+        CType(modMain.frmProjectMain, frmProjectMain).btnRespondentReports.PerformClick()
+        Dim oGrid As DataGridView = SFScoringSoftwareV5.My.MyProject.Forms.frmReport.DataGridView1
+        Dim oRow1 As DataGridViewRow = oGrid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("RecordID").Value.ToString() = "R1")
+        Dim oRow2 As DataGridViewRow = oGrid.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("RecordID").Value.ToString() = "R2")
+
+        ' R1's row is selected while R2's report button is clicked.
+        oGrid.ClearSelection()
+        oRow1.Cells("RecordID").Selected = True
+        GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oGrid, {New DataGridViewCellEventArgs(oGrid.Columns("ViewReport").Index, oRow2.Index)})
+
+        Dim oReport As SFSurveyReport = CType(GetType(frmRespondentReportWebBrowser).GetField("_SFSurveyReport", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(SFScoringSoftwareV5.My.MyProject.Forms.frmRespondentReportWebBrowser), SFSurveyReport)
+        Assert.Equal("R2", oReport.RecordID)
+    End Sub
+
+    <Fact>
     Public Sub MOSSleepReportNamesTheProblemAreaOfTheLowScale()
         If RanInProgramProcess() Then Return
         StartProgram()
