@@ -1,9 +1,10 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Slips in the program (issue 14), each met through the forms as a user meets it.
+''' Editing and opening projects and entering records in the grid, each met through the forms as a
+''' user meets it.
 ''' </summary>
-Public Class SlipTests
+Public Class ProjectAndGridEntryTests
 
     <Fact>
     Public Sub EditingAProjectKeepsItsConditionBenchmarks()
