@@ -258,116 +258,116 @@ Public Class frmDataImport
         Call OpenConnection(oCurrentProject.ProjectPath)
         Try
 
-        For Each dgRow In dgDataGrid.Rows
-            ' Counts rows attempted. It is decremented when a row is skipped for lack of credits,
-            ' so the final label counts every row that had a credit, including rows whose save
-            ' returned 0.
-            iSavedRowNumber += 1
-            ' Display errors are ignored so that a progress update cannot stop the import.
-            Try
-                ' The total shown is iLineCount less one, not the grid row count that sets the
-                ' progress bar maximum.
-                lblProgress.Text = "Processing and Saving Record " & iSavedRowNumber.ToString & " of " & (iLineCount - 1).ToString & " for Project " & oCurrentProject.ProjectName & "."
-                lblProgress.Refresh()
-                ProgressBar1.Increment(1)
-                ProgressBar1.Refresh()
-            Catch ex As Exception
-            End Try
-            'CollectMemberInfoFlag determines if each record represents a different person or not
-            If oCurrentProject.CollectMemberInfoFlag = True Then
-                'Check if each person record already exists
-                sUserID = GetDataGridColumnValue(dgRow, "UserID")
-                'Try to load an existing person
-                oCurrentMember.Initialize()
-                ' Members are matched by UserID. A new member is created only when none exists in
-                ' the project; otherwise the stored record is loaded and the row's name and date
-                ' fields are ignored.
-                If oCurrentMember.Exists(sUserID, oCurrentProject.ProjectPath) = False Then
-                    oCurrentMember = New Member
-                    oCurrentMember.UserID = sUserID
-                    oCurrentMember.FirstName = GetDataGridColumnValue(dgRow, "FirstName")
-                    oCurrentMember.MiddleName = GetDataGridColumnValue(dgRow, "MiddleName")
-                    oCurrentMember.LastName = GetDataGridColumnValue(dgRow, "LastName")
-                    oCurrentMember.Gender = GetGender(GetDataGridColumnValue(dgRow, "Gender"))
-                    Try
-                        ' CDate throws on an empty or unparsable value. The catch then leaves DOB
-                        ' empty and Age at 0. Age is measured to today, not to the survey date.
-                        oCurrentMember.DOB = CDate(GetDataGridColumnValue(dgRow, "DateOfBirth"))
-                        oCurrentMember.Age = Age(oCurrentMember.DOB, Now.ToShortDateString)
-                    Catch ex As Exception
-                        oCurrentMember.DOB = String.Empty
-                        oCurrentMember.Age = 0
-                    End Try
-                    oCurrentMember.SystemUserID = Guid.NewGuid
-                    Try
-                        ' A failure saving the member skips the row, which is then reported as
-                        ' not saved.
-                        SaveMemberInfo()
-                    Catch ex As Exception
-                        bAllRowsSaved = False
-                        Continue For
-                    End Try
-                Else
-                    oCurrentMember.LoadByUserID(sUserID, oCurrentProject.ProjectPath)
-                End If
-            Else
-                'Save survey without associating a Member record.
-                'This will prevent an extra member record from being created.
-                oCurrentMember = New Member()
-                ' Without member collection, each row gets a fresh Member with a new GUID and no
-                ' name fields.
-                oCurrentMember.SystemUserID = Guid.NewGuid
+            For Each dgRow In dgDataGrid.Rows
+                ' Counts rows attempted. It is decremented when a row is skipped for lack of credits,
+                ' so the final label counts every row that had a credit, including rows whose save
+                ' returned 0.
+                iSavedRowNumber += 1
+                ' Display errors are ignored so that a progress update cannot stop the import.
                 Try
-                    SaveMemberInfo()
+                    ' The total shown is iLineCount less one, not the grid row count that sets the
+                    ' progress bar maximum.
+                    lblProgress.Text = "Processing and Saving Record " & iSavedRowNumber.ToString & " of " & (iLineCount - 1).ToString & " for Project " & oCurrentProject.ProjectName & "."
+                    lblProgress.Refresh()
+                    ProgressBar1.Increment(1)
+                    ProgressBar1.Refresh()
                 Catch ex As Exception
                 End Try
-            End If
-            Try
-                ' IIf evaluates both branches. An empty date uses dRowDate, which is taken once
-                ' before the loop, so every such row gets the same timestamp. An unparsable date
-                ' throws and also falls back to dRowDate.
-                oCurrentSurvey.SurveyDate = IIf(GetDataGridColumnValue(dgRow, "SurveyDate") = "", dRowDate, GetDataGridColumnValue(dgRow, "SurveyDate"))
-            Catch ex As Exception
-                oCurrentSurvey.SurveyDate = dRowDate
-            End Try
-            ' RecordID falls back to the PID column. If both are missing or blank, RecordID is
-            ' empty.
-            If GetDataGridColumnValue(dgRow, "RecordID") <> String.Empty Then
-                oCurrentSurvey.RecordID = GetDataGridColumnValue(dgRow, "RecordID")
-            Else
-                oCurrentSurvey.RecordID = GetDataGridColumnValue(dgRow, "PID")
-            End If
-            ' oCurrentSurvey is reused across rows, so Timepoint is cleared first. Otherwise a row
-            ' without a Timepoint would keep the previous row's value.
-            oCurrentSurvey.Timepoint = ""
-            If GetDataGridColumnValue(dgRow, "Timepoint") <> String.Empty Then
-                oCurrentSurvey.Timepoint = GetDataGridColumnValue(dgRow, "Timepoint")
-            End If
-            oCurrentSurvey.InputMethod = "import"
-            dgCellCollection = New DataGridViewCellCollection(dgRow)
-            dgCellCollection = dgRow.Cells
-            oCurrentSurvey.ClearResponses()
-            Call GetSurveyResponses(dgCellCollection)
-            'Check that there are enough credits to score the survey
-            If HasCreditsForSurveyID(oCurrentProject.SurveyID, 1, False) Then
-                Call ScoreSurvey(False, True, True)
-                ' A return value of 0 from SaveSurveyData is taken to mean the row was not saved.
-                bDataRowSaved = (SaveSurveyData() <> 0)
-            Else
-                bDataRowSaved = False
-                ' The skipped row must not be counted in the "records imported" total shown at the
-                ' end.
-                iSavedRowNumber -= 1
-            End If
-            If bDataRowSaved = False Then
-                bAllRowsSaved = False
-            End If
-        Next
+                'CollectMemberInfoFlag determines if each record represents a different person or not
+                If oCurrentProject.CollectMemberInfoFlag = True Then
+                    'Check if each person record already exists
+                    sUserID = GetDataGridColumnValue(dgRow, "UserID")
+                    'Try to load an existing person
+                    oCurrentMember.Initialize()
+                    ' Members are matched by UserID. A new member is created only when none exists in
+                    ' the project; otherwise the stored record is loaded and the row's name and date
+                    ' fields are ignored.
+                    If oCurrentMember.Exists(sUserID, oCurrentProject.ProjectPath) = False Then
+                        oCurrentMember = New Member
+                        oCurrentMember.UserID = sUserID
+                        oCurrentMember.FirstName = GetDataGridColumnValue(dgRow, "FirstName")
+                        oCurrentMember.MiddleName = GetDataGridColumnValue(dgRow, "MiddleName")
+                        oCurrentMember.LastName = GetDataGridColumnValue(dgRow, "LastName")
+                        oCurrentMember.Gender = GetGender(GetDataGridColumnValue(dgRow, "Gender"))
+                        Try
+                            ' CDate throws on an empty or unparsable value. The catch then leaves DOB
+                            ' empty and Age at 0. Age is measured to today, not to the survey date.
+                            oCurrentMember.DOB = CDate(GetDataGridColumnValue(dgRow, "DateOfBirth"))
+                            oCurrentMember.Age = Age(oCurrentMember.DOB, Now.ToShortDateString)
+                        Catch ex As Exception
+                            oCurrentMember.DOB = String.Empty
+                            oCurrentMember.Age = 0
+                        End Try
+                        oCurrentMember.SystemUserID = Guid.NewGuid
+                        Try
+                            ' A failure saving the member skips the row, which is then reported as
+                            ' not saved.
+                            SaveMemberInfo()
+                        Catch ex As Exception
+                            bAllRowsSaved = False
+                            Continue For
+                        End Try
+                    Else
+                        oCurrentMember.LoadByUserID(sUserID, oCurrentProject.ProjectPath)
+                    End If
+                Else
+                    'Save survey without associating a Member record.
+                    'This will prevent an extra member record from being created.
+                    oCurrentMember = New Member()
+                    ' Without member collection, each row gets a fresh Member with a new GUID and no
+                    ' name fields.
+                    oCurrentMember.SystemUserID = Guid.NewGuid
+                    Try
+                        SaveMemberInfo()
+                    Catch ex As Exception
+                    End Try
+                End If
+                Try
+                    ' IIf evaluates both branches. An empty date uses dRowDate, which is taken once
+                    ' before the loop, so every such row gets the same timestamp. An unparsable date
+                    ' throws and also falls back to dRowDate.
+                    oCurrentSurvey.SurveyDate = IIf(GetDataGridColumnValue(dgRow, "SurveyDate") = "", dRowDate, GetDataGridColumnValue(dgRow, "SurveyDate"))
+                Catch ex As Exception
+                    oCurrentSurvey.SurveyDate = dRowDate
+                End Try
+                ' RecordID falls back to the PID column. If both are missing or blank, RecordID is
+                ' empty.
+                If GetDataGridColumnValue(dgRow, "RecordID") <> String.Empty Then
+                    oCurrentSurvey.RecordID = GetDataGridColumnValue(dgRow, "RecordID")
+                Else
+                    oCurrentSurvey.RecordID = GetDataGridColumnValue(dgRow, "PID")
+                End If
+                ' oCurrentSurvey is reused across rows, so Timepoint is cleared first. Otherwise a row
+                ' without a Timepoint would keep the previous row's value.
+                oCurrentSurvey.Timepoint = ""
+                If GetDataGridColumnValue(dgRow, "Timepoint") <> String.Empty Then
+                    oCurrentSurvey.Timepoint = GetDataGridColumnValue(dgRow, "Timepoint")
+                End If
+                oCurrentSurvey.InputMethod = "import"
+                dgCellCollection = New DataGridViewCellCollection(dgRow)
+                dgCellCollection = dgRow.Cells
+                oCurrentSurvey.ClearResponses()
+                Call GetSurveyResponses(dgCellCollection)
+                'Check that there are enough credits to score the survey
+                If HasCreditsForSurveyID(oCurrentProject.SurveyID, 1, False) Then
+                    Call ScoreSurvey(False, True, True)
+                    ' A return value of 0 from SaveSurveyData is taken to mean the row was not saved.
+                    bDataRowSaved = (SaveSurveyData() <> 0)
+                Else
+                    bDataRowSaved = False
+                    ' The skipped row must not be counted in the "records imported" total shown at the
+                    ' end.
+                    iSavedRowNumber -= 1
+                End If
+                If bDataRowSaved = False Then
+                    bAllRowsSaved = False
+                End If
+            Next
 
-        Try
-            UpdateProjectDQEStatus(0)
-        Catch ex As Exception
-        End Try
+            Try
+                UpdateProjectDQEStatus(0)
+            Catch ex As Exception
+            End Try
 
         Finally
             CloseConnection()
