@@ -125,7 +125,7 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub ACTReportLoadedAgainShowsOnlyTheRespondentsSessions()
+    Public Sub ACTReportShownAgainShowsOnlyTheRespondentsSessions()
         If RanInProgramProcess() Then Return
         StartProgram()
         CreateProject("ACT Test", Surveys.SurveyID.ACT)
@@ -133,11 +133,12 @@ Public Class ReportTests
         SaveRecord(oMember, "R1", #1/10/2024#, "")
         SaveRecord(oMember, "R2", #2/10/2024#, "")
 
-        ' The report window loads the same model again for the next report it shows.
-        Dim oReport As New ACTSurveyReport
+        ' The report window, still open, shows the report a second time.
+        Dim fReport As frmRespondentReportWebBrowser = SFScoringSoftwareV5.My.MyProject.Forms.frmRespondentReportWebBrowser
         For i As Integer = 1 To 2
-            oReport.LoadReport(oCurrentProject.ProjectID.ToString, oCurrentSurvey.SystemRecordID.ToString, oCurrentProject.ProjectPath, "respondent")
+            fReport.loadDisplayReport(oCurrentProject.ProjectID.ToString, oCurrentSurvey.SystemRecordID.ToString, oCurrentProject.ProjectPath, "respondent")
         Next
+        Dim oReport As ACTSurveyReport = CType(GetType(frmRespondentReportWebBrowser).GetField("_ACTSurveyReport", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fReport), ACTSurveyReport)
 
         Assert.Equal("5," & #1/10/2024#.ToShortDateString & "|5," & #2/10/2024#.ToShortDateString, oReport.ColData)
     End Sub

@@ -224,9 +224,6 @@ Public Class ACTSurveyReport
         _Loaded = False
         _LoadErrorEncountered = False
         _LoadErrorMessage = String.Empty
-        _HasMemberInfo = False
-        _HasMultipleSessions = False
-        _ColData = String.Empty
 
         oProject.Load(ProjectID, DataSource)
         If oProject.Loaded Then

@@ -448,9 +448,6 @@ Public Class MOSSleepRevised2010SurveyReport
         _Loaded = False
         _LoadErrorEncountered = False
         _LoadErrorMessage = String.Empty
-        _HasMemberInfo = False
-        _HasMultipleSessions = False
-        _SleepProblemsScoreHistory = String.Empty
 
         '-- Load the current project
         oThisProject.Load(ProjectID, DataSource)

@@ -221,9 +221,6 @@ Public Class RIS6SurveyReport
     _Loaded = False
     _LoadErrorEncountered = False
     _LoadErrorMessage = String.Empty
-    _HasMemberInfo = False
-    _HasMultipleSessions = False
-    _ColData = String.Empty
 
     Dim oProject As New Project
     Dim oSService As New SurveyData

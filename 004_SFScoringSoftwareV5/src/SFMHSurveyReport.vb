@@ -478,11 +478,6 @@ Public Class SFMHSurveyReport
         _Loaded = False
         _LoadErrorEncountered = False
         _LoadErrorMessage = String.Empty
-        _HasMemberInfo = False
-        _HasMultipleSessions = False
-        _PHSHistory = String.Empty
-        _MHSHistory = String.Empty
-        _MSHistory = String.Empty
         ' --- Load the Project Object
         oProject.Load(ProjectID, DataSource)
         If Not oProject.Loaded Then

@@ -546,12 +546,6 @@ Public Class [SFPAINSurveyReport]
         '1 - Error encountered during load
         _LoadErrorEncountered = False
         _LoadErrorMessage = String.Empty
-        _HasMemberInfo = False
-        _HasMultipleSessions = False
-        _PHSHistory = String.Empty
-        _MHSHistory = String.Empty
-        _PSHistory = String.Empty
-        _PIHistory = String.Empty
         '2 - Load project attributes
         oProject.Load(ProjectID, DataSource)
         If oProject.Loaded Then
@@ -937,7 +931,7 @@ Public Class [SFPAINSurveyReport]
 
                     'Populate the MemberSessions members
                     iNumberOfSessions = -1 'set this to invalid number
-                    ' A count of zero skips the loop and leaves the history strings empty.
+                    ' A count of zero skips the loop and leaves the history strings as they were.
                     iNumberOfSessions = aoMemberSessions.Count
 
                     'if there are too many sessions

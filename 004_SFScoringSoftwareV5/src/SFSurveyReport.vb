@@ -457,9 +457,9 @@ Public Class SFSurveyReport
 #Region "Public Methods"
     ''' <summary>
     ''' Loads project, survey, member and norm data, then fills every report field. Afterwards,
-    ''' check LoadErrorEncountered and LoadErrorMessage. The three status fields and the member and
-    ''' session flags are reset at the start. Other fields keep values from an earlier call on the
-    ''' same object until they are overwritten.
+    ''' check LoadErrorEncountered and LoadErrorMessage. Only the three status fields are reset at
+    ''' the start. Other fields keep values from an earlier call on the same object until they are
+    ''' overwritten.
     ''' </summary>
     Public Sub LoadReport(ByVal ProjectID As String, ByVal SystemRecordID As String, ByVal DataSource As String, ByVal sReportType As String, Optional ByVal sBenchmarkType As String = "")
         Dim oProject As Project = New Project
@@ -473,8 +473,6 @@ Public Class SFSurveyReport
         _Loaded = False
         _LoadErrorEncountered = False
         _LoadErrorMessage = String.Empty
-        _HasMemberInfo = False
-        _HasMultipleSessions = False
 
         'Load project data
         oProject.Load(ProjectID, DataSource)

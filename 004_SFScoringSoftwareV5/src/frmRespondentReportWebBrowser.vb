@@ -9,8 +9,8 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class frmRespondentReportWebBrowser
     ''' <summary>
-    ''' There is one model per report type, each created with the form. Only the model that matches
-    ''' oCurrentSurvey.ReportType is loaded in loadDisplayReport; the others stay as constructed.
+    ''' There is one model per report type. loadDisplayReport builds the one that matches
+    ''' oCurrentSurvey.ReportType afresh for each report; the others stay as constructed.
     ''' </summary>
     Private _SFSurveyReport As SFSurveyReport = New SFSurveyReport
     Private _SF10SurveyReport As SF10SurveyReport = New SF10SurveyReport
@@ -100,24 +100,31 @@ Public Class frmRespondentReportWebBrowser
             Case "SF"
                 ' Every model is loaded before Navigate is called, so its data is in place when
                 ' DocumentCompleted fires.
+                _SFSurveyReport = New SFSurveyReport
                 _SFSurveyReport.LoadReport(ProjectID, SystemRecordID, DataSource, sReportType, benchmarkType)
                 _SFSurveyReport.ReportType = sReportType
             Case "SF10"
+                _SF10SurveyReport = New SF10SurveyReport
                 _SF10SurveyReport.LoadReport(ProjectID, SystemRecordID, DataSource, sReportType)
                 _SF10SurveyReport.ReportType = sReportType
             Case "ACT"
+                _ACTSurveyReport = New ACTSurveyReport
                 _ACTSurveyReport.LoadReport(ProjectID, SystemRecordID, DataSource, sReportType)
                 _ACTSurveyReport.ReportType = sReportType
             Case "RIS6"
+                _RIS6SurveyReport = New RIS6SurveyReport
                 _RIS6SurveyReport.LoadReport(ProjectID, SystemRecordID, DataSource, sReportType)
                 _RIS6SurveyReport.ReportType = sReportType
             Case "SFMH"
+                _SFMHSurveyReport = New SFMHSurveyReport
                 _SFMHSurveyReport.LoadReport(ProjectID, SystemRecordID, DataSource, sReportType)
                 _SFMHSurveyReport.ReportType = sReportType
             Case "SFPAIN"
+                _SFPAINSurveyReport = New SFPAINSurveyReport
                 _SFPAINSurveyReport.LoadReport(ProjectID, SystemRecordID, DataSource, sReportType)
                 _SFPAINSurveyReport.ReportType = sReportType
             Case "MOSSleep6Revised2010", "MOSSleep12Revised2010"
+                _MOSSleepSurveyReport = New MOSSleepRevised2010SurveyReport
                 _MOSSleepSurveyReport.LoadReport(ProjectID, SystemRecordID, DataSource, sReportType)
                 _MOSSleepSurveyReport.ReportType = sReportType
         End Select
