@@ -108,7 +108,6 @@ Module modXmlUtil
         Using oStreamWriter As StreamWriter = New StreamWriter(sFileName)
             Dim oTxtWriter As New XmlTextWriter(oStreamWriter)
             xmlDoc.WriteTo(oTxtWriter)
-            oStreamWriter.Close()
         End Using
     End Sub
 
