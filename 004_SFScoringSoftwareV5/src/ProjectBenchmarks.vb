@@ -177,21 +177,21 @@ Public Class ProjectBenchmarks
         Return sbBenchmarkList.ToString.TrimEnd
 
     End Function
-    Default Public ReadOnly Property Item(ByVal iIndex As Integer) As Benchmark
+    Default Public ReadOnly Property Item(ByVal iIndex As Integer) As ProjectBenchmark
         Get
             ' The appropriate item is retrieved from the List object and
-            ' explicitly cast to the Benchmark type, then returned to the 
+            ' explicitly cast to the ProjectBenchmark type, then returned to the 
             ' caller.
-            Return CType(List.Item(iIndex), Benchmark)
+            Return CType(List.Item(iIndex), ProjectBenchmark)
         End Get
     End Property
 
-    Public ReadOnly Property ItemById(ByVal BenchmakrID As Integer) As Benchmark
+    Public ReadOnly Property ItemById(ByVal BenchmakrID As Integer) As ProjectBenchmark
         Get
             ' The item with the supplied BenchmarkID is looked up in the List object
             ' and returned to the caller, or Nothing if it is not found.
             Dim bFound As Boolean = False
-            Dim oBenchmark As New Benchmark
+            Dim oBenchmark As New ProjectBenchmark
             For Each oBenchmark In List
                 If oBenchmark.BenchmarkID = BenchmakrID Then
                     bFound = True

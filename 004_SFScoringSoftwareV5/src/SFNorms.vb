@@ -237,7 +237,7 @@ Public Class SFNorms
 #End Region
 
 #Region "Public Properties"
-    Default Public ReadOnly Property Item(ByVal iIndex As Integer) As Benchmark
+    Default Public ReadOnly Property Item(ByVal iIndex As Integer) As SFNorm
         Get
             Return Me.List(iIndex)
         End Get
