@@ -2042,7 +2042,7 @@ Module modMain
         ' Reloads the shared oXMLDoc from disk on every call.
         oXMLDoc.Load(sXMLConfigPath)
         '  We need to get the config file from the config file
-        xmlNode = oXMLDoc.SelectSingleNode("QM_DESKTOP_SETTINGS/SURVEYS/SURVEY[@id=" & oCurrentSurvey.SurveyID & "]")
+        xmlNode = oXMLDoc.SelectSingleNode("QM_DESKTOP_SETTINGS/SURVEYS/SURVEY[@id=" & SurveyID & "]")
         ' Throws if no SURVEY matches or the match lacks xml_config.
         xmlConfigFile = xmlNode.Attributes.GetNamedItem("xml_config").Value
 
