@@ -14,6 +14,18 @@ Public Class ScoringLibraryTests
         Return colAnswers
     End Function
 
+    ' Version 1 asks the role items yes/no and some energy and mood items on six points.
+    Private Shared Function BestSF36v1Answers() As Dictionary(Of String, Double)
+        Dim colV1Answers As Dictionary(Of String, Double) = BestSF36v2Answers()
+        For Each sItem As String In {"RP01", "RP02", "RP03", "RP04", "RE01", "RE02", "RE03"}
+            colV1Answers(sItem) = 2
+        Next
+        For Each sItem As String In {"VT03", "VT04", "MH01", "MH02", "MH04"}
+            colV1Answers(sItem) = 6
+        Next
+        Return colV1Answers
+    End Function
+
     <Fact>
     Public Sub SF36v1AndSF36v2ScoreTheHealthiestAnswers()
         Dim oSF36v2 As New SF36v2
@@ -24,22 +36,34 @@ Public Class ScoringLibraryTests
         Assert.Equal(59.01, Math.Round(oSF36v2.results("PCS"), 2))
         Assert.Equal(62.28, Math.Round(oSF36v2.results("MCS"), 2))
 
-        ' Version 1 asks the role items yes/no and some energy and mood items on six points.
-        Dim colV1Answers As Dictionary(Of String, Double) = BestSF36v2Answers()
-        For Each sItem As String In {"RP01", "RP02", "RP03", "RP04", "RE01", "RE02", "RE03"}
-            colV1Answers(sItem) = 2
-        Next
-        For Each sItem As String In {"VT03", "VT04", "MH01", "MH02", "MH04"}
-            colV1Answers(sItem) = 6
-        Next
         Dim oSF36 As New SF36
         oSF36.norms = 1
         oSF36.clear()
-        oSF36.responses = colV1Answers
+        oSF36.responses = BestSF36v1Answers()
         oSF36.score()
         Assert.Equal(100.0, oSF36.results("PF"))
         Assert.Equal(59.16, Math.Round(oSF36.results("PCS"), 2))
         Assert.Equal(61.99, Math.Round(oSF36.results("MCS"), 2))
+    End Sub
+
+    <Fact>
+    Public Sub SF6DLimitInBathingOutranksALimitInModerateActivities()
+        ' PF10 answered 2 is physical level 5 whether PF02 is answered 1 (level 4) or 2 (level 3).
+        For Each oSurvey As Object In {New SF36, New SF36v2}
+            Dim dSF6D(1) As Double
+            For iPF02 As Integer = 1 To 2
+                Dim colAnswers As Dictionary(Of String, Double) = If(TypeOf oSurvey Is SF36, BestSF36v1Answers(), BestSF36v2Answers())
+                colAnswers("PF10") = 2
+                colAnswers("PF02") = iPF02
+                oSurvey.norms = 1
+                oSurvey.clear()
+                oSurvey.responses = colAnswers
+                oSurvey.score()
+                dSF6D(iPF02 - 1) = oSurvey.results("SF6D")
+            Next
+            Assert.NotEqual(-1.0, dSF6D(1))
+            Assert.Equal(dSF6D(1), dSF6D(0))
+        Next
     End Sub
 
     <Fact>

@@ -1013,13 +1013,13 @@ End Sub
 				pf_level = 3
 			End If
 
-			If mResponses("PF10") = 2 Then
-				pf_level = 5
+			If mResponses("PF02") = 1 Then
+				pf_level = 4
 				s_score = 1
 			End If
 
-			If mResponses("PF02") = 1 Then
-				pf_level = 4
+			If mResponses("PF10") = 2 Then
+				pf_level = 5
 				s_score = 1
 			End If
 

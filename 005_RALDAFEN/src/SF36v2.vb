@@ -786,15 +786,15 @@ Public Class SF36v2
                 PHYSfdir = 3
             End If
 
-            If mResponses("PF10") = 2 Then
-                PHYSfdir = 5
+            If mResponses("PF02") = 1 Then
+                PHYSfdir = 4
                 ' ModifyPainItemApplies marks that some dimension reached a severe level; the
                 ' extra 0.032 is subtracted once however many do.
                 ModifyPainItemApplies = 1
             End If
 
-            If mResponses("PF02") = 1 Then
-                PHYSfdir = 4
+            If mResponses("PF10") = 2 Then
+                PHYSfdir = 5
                 ModifyPainItemApplies = 1
             End If
 
