@@ -868,7 +868,7 @@ Public Class SF12
         'GH01
         ITEMS.Add("GH01", {"", "GH1_4", "GH1_3", "GH1_2", "GH1_1"})
         'PF02
-        ITEMS.Add("PF02", {"PF02_1", "PF02_2", "", "", ""})
+        ITEMS.Add("PF02", {"PF02_1", "PF02_2", ""})
         'PF04
         ITEMS.Add("PF04", {"PF04_1", "PF04_2", ""})
         'RP02
