@@ -844,6 +844,22 @@ Public Class SFMHSurveyReport
                         End If
 
                     Next
+
+                    ' Item 1 is this record and item 2 the session before it, whose summary
+                    ' scores the progress texts compare with.
+                    If oMemberSessions.Count > 1 Then
+                        oSurveyData = oMemberSessions.Item(2)
+                        If oSurveyData.PCS <> Double.MinValue And oSurveyData.MCS <> Double.MinValue Then
+                            _HasMultipleSessions = True
+                            _PreviousSurveyDate = oSurveyData.SurveyDate
+                            _PreviousPhysicalHealthSummary = CInt(Math.Round(oSurveyData.PCS))
+                            _PreviousMentalHealthSummary = CInt(Math.Round(oSurveyData.MCS))
+                            _PhysicalHealthSummaryProgressChangeText = getSummaryScaleScoreChangeText(PHSScore, PreviousPhysicalHealthSummary)
+                            _MentalHealthSummaryProgressChangeText = getSummaryScaleScoreChangeText(MHSScore, PreviousMentalHealthSummary)
+                            _SummaryScoresProgressBullet1 = getProgressSummaryScoresBullet(PhysicalHealthSummaryProgressChangeText, MentalHealthSummaryProgressChangeText, 1)
+                            _SummaryScoresProgressBullet2 = getProgressSummaryScoresBullet(PhysicalHealthSummaryProgressChangeText, MentalHealthSummaryProgressChangeText, 2)
+                        End If
+                    End If
                 End If
 
                 ' Only reached when no earlier step exited the method; stays False if a step recorded an error.

@@ -1010,6 +1010,22 @@ Public Class [SFPAINSurveyReport]
                             _PSHistory = sTmpPainSeverity & "," & oCurrentSurvey.SurveyDate.ToShortDateString & "," & IIf(oCurrentSurvey.FPain1_Response >= 0, 24.0 * (Math.Round(oCurrentSurvey.FPain1_Response, 0) - 1), sTmpPainSeverity)
                         End If
                     Next
+
+                    ' Item 1 is this record and item 2 the session before it, whose summary
+                    ' scores the progress texts compare with.
+                    If aoMemberSessions.Count > 1 Then
+                        oCurrentSurvey = aoMemberSessions.Item(2)
+                        If oCurrentSurvey.PCS <> Double.MinValue And oCurrentSurvey.MCS <> Double.MinValue Then
+                            _HasMultipleSessions = True
+                            _PreviousSurveyDate = oCurrentSurvey.SurveyDate
+                            _PreviousPhysicalHealthSummary = CInt(Math.Round(oCurrentSurvey.PCS))
+                            _PreviousMentalHealthSummary = CInt(Math.Round(oCurrentSurvey.MCS))
+                            _PhysicalHealthSummaryProgressChangeText = getSummaryScaleScoreChangeText(PHSScore, PreviousPhysicalHealthSummary)
+                            _MentalHealthSummaryProgressChangeText = getSummaryScaleScoreChangeText(MHSScore, PreviousMentalHealthSummary)
+                            _SummaryScoresProgressBullet1 = getProgressSummaryScoresBullet(PhysicalHealthSummaryProgressChangeText, MentalHealthSummaryProgressChangeText, 1)
+                            _SummaryScoresProgressBullet2 = getProgressSummaryScoresBullet(PhysicalHealthSummaryProgressChangeText, MentalHealthSummaryProgressChangeText, 2)
+                        End If
+                    End If
                 End If
                 '6 - Save data and update state
                 _Loaded = True
