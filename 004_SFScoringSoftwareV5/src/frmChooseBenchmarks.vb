@@ -64,7 +64,8 @@ Public Class frmChooseBenchmarks
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim sBenchmarks As New System.Text.StringBuilder
-        For Each oControl As CheckBox In flowPanelBenchmarks.Controls
+        ' A check box for a new project, a radio button for the aggregate report.
+        For Each oControl As Object In flowPanelBenchmarks.Controls
             If oControl.Checked Then
                 sBenchmarks.Append(oControl.Text + ", ")
             End If
@@ -75,8 +76,12 @@ Public Class frmChooseBenchmarks
             ' ticked the result stays empty.
             strBenchmarks = Strings.Left(strBenchmarks, (strBenchmarks.Length - 2))
         End If
-        ' Replaces the project's list, even with an empty string.
-        oNewProjectForm.txtBenchmarks.Text = strBenchmarks
+        ' Replaces the project's list or the report's choice, even with an empty string.
+        If eCallingForm = CallingForm.NewProject Then
+            oNewProjectForm.txtBenchmarks.Text = strBenchmarks
+        Else
+            oAggregateReportForm.cboBenchmarks.Text = strBenchmarks
+        End If
         Me.Close()
     End Sub
 
