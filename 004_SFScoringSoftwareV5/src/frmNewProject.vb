@@ -583,8 +583,8 @@ Public Class frmNewProject
             ExecuteSQLReturnNothing(sSQL.ToString)
 
         Catch ex As Exception
-            ' A failure here is only reported. bProjectSaved is already True, so
-            ' btnCreateProject_Click still loads the new project.
+            ' The new file has no Project row, so btnCreateProject_Click must not load it.
+            bProjectSaved = False
             MsgBox("Unable to save the Project Data. The message was " & ex.Message, MsgBoxStyle.Exclamation)
         Finally
             CloseConnection()
