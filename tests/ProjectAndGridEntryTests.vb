@@ -34,19 +34,21 @@ Public Class ProjectAndGridEntryTests
         StartProgram()
         Dim sPath As String = CreateProject("Grid", Surveys.SurveyID.SF36v2)
         oCurrentProject.ProjectBenchmarks.Create(New ProjectBenchmark With {.ProjectID = oCurrentProject.ProjectID, .Benchmark = "Asthma", .BenchmarkID = 3})
-        ' Every placeholder mean is 50. Known ages are given another one, so that a respondent
-        ' compared at a known age shows it.
+        ' Every placeholder mean is 50. Known ages from 30 are given another one, so that a
+        ' respondent compared at such an age shows it.
         For Each oBenchmark As Benchmark In colItemBenchmarks
-            If oBenchmark.BenchmarkID = 3 AndAlso oBenchmark.AgeStart >= 0 Then oBenchmark.Mean = -1000
+            If oBenchmark.BenchmarkID = 3 AndAlso oBenchmark.AgeStart >= 0 Then oBenchmark.Mean = -1000 : oBenchmark.AgeStart = 30
         Next
         Assert.True(EnterRecord(AllAnswered(), "A", "Female", "1/15/1960"))
         Assert.True(EnterRecord(AllAnswered(), "B"))
+        ' C turns 30 tomorrow, so is compared at 29 and finds no benchmark.
+        Assert.True(EnterRecord(AllAnswered(), "C", "Female", Today.AddYears(-30).AddDays(1).ToString("M/d/yyyy", Globalization.CultureInfo.InvariantCulture)))
 
         LoadProject(sPath)
         ReloadProjectMain()
         Dim dt As DataTable = CType(CType(CType(modMain.frmProjectMain, frmProjectMain).DataGridView1.DataSource, BindingSource).DataSource, DataTable)
-        Assert.Equal({"A", "B"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("UserID").ToString()))
-        Assert.Equal({"At or above", "Below"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("Asthma_PCS").ToString()))
+        Assert.Equal({"A", "B", "C"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("UserID").ToString()))
+        Assert.Equal({"At or above", "Below", ""}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("Asthma_PCS").ToString()))
     End Sub
 
     <Fact>

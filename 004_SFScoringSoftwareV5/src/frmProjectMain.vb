@@ -375,10 +375,9 @@ Public Class frmProjectMain
                     dtDOB = CType(oRow("DateOfBirth"), DateTime)
                 End If
                 ' A DateTime set to Nothing equals MinValue, so this test means "a birth date was
-                ' read". Age stays -1 otherwise. DateDiff by year counts calendar-year boundaries,
-                ' not birthdays. Someone born in December gets 1 in the January right after.
+                ' read". Age stays -1 otherwise.
                 If Not dtDOB = System.DateTime.MinValue Then
-                    iAge = CInt(DateDiff(DateInterval.Year, dtDOB, Today))
+                    iAge = CInt(Age(dtDOB, Today))
                 End If
             End If
 
@@ -470,7 +469,7 @@ Public Class frmProjectMain
                         dtDOB = CType(oRow("DateOfBirth"), DateTime)
                     End If
                     If Not dtDOB = System.DateTime.MinValue Then
-                        iAge = CInt(DateDiff(DateInterval.Year, dtDOB, Today))
+                        iAge = CInt(Age(dtDOB, Today))
                     End If
                 End If
 

@@ -836,11 +836,9 @@ Module modProject
             End If
             ' A Date set to Nothing holds the minimum date, so this test means a DOB was read.
             If Not sDOB = Nothing Then
-                ' DateDiff by Year counts calendar-year boundaries, not birthdays: a birth date of
-                ' 31 December gives age 1 on the next 1 January. Age is measured to today, not to
-                ' the survey date. An age of -1 is passed on when member info is not collected or
-                ' the DOB is missing or not a date.
-                iAge = CInt(DateDiff(DateInterval.Year, sDOB, Today))
+                ' Whole years to today, not to the survey date. An age of -1 is passed on when
+                ' member info is not collected or the DOB is missing or not a date.
+                iAge = CInt(Age(sDOB, Today))
             End If
         End If
 
@@ -962,9 +960,9 @@ Module modProject
                 sDOB = dReader.Item("DateOfBirth")
             End If
             If Not sDOB = Nothing Then
-                ' Same age rule as CalculateConditionBenchmarkValues: year boundaries up to today,
+                ' Same age rule as CalculateConditionBenchmarkValues: whole years up to today,
                 ' and -1 when no usable DOB exists.
-                iAge = CInt(DateDiff(DateInterval.Year, sDOB, Today))
+                iAge = CInt(Age(sDOB, Today))
             End If
         End If
 
