@@ -63,15 +63,15 @@ Public Class RALDAFENTests
 
     <Fact>
     Public Sub SF12PF02OutsideItsThreeAnswersIsScoredAsMissing()
-        Dim dPCS(1) As Double
+        Dim colPCS As New List(Of Double)
         For Each dPF02 As Double In {-1, 4}
             Dim sf As New SF12
             sf.clear()
             sf.responses = New Dictionary(Of String, Double) From {{"PF02", dPF02}, {"PF04", 3}, {"RP02", 2}, {"RP03", 2}, {"BP02", 1}, {"GH01", 1}, {"VT02", 1}, {"SF02", 5}, {"RE02", 2}, {"RE03", 2}, {"MH03", 1}, {"MH04", 6}}
             sf.score()
-            dPCS(If(dPF02 = 4, 1, 0)) = sf.results("PCS")
+            colPCS.Add(sf.results("PCS"))
         Next
-        Assert.Equal(dPCS(0), dPCS(1))
+        Assert.Equal(colPCS(0), colPCS(1))
     End Sub
 
     <Fact>
